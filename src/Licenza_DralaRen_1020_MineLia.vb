@@ -1,0 +1,6 @@
+''' <summary>
+''' Empty profile class with no members, so it adds no behaviour.
+''' </summary>
+Public Class Licenza_DralaRen_1020_MineLia
+
+End Class
