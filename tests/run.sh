@@ -1,0 +1,24 @@
+#!/bin/bash
+# Installs what is missing (Mono, Xvfb, gcc, the FTP server), builds Dorvalin with its
+# stand-ins and tests, runs the tests under Mono on Xvfb, and ends with "N passed, N failed".
+cd "$(dirname "$0")/.." || exit 1
+PKGS="mono-runtime mono-devel libmono-system-windows-forms4.0-cil libmono-system-data4.0-cil libmono-sqlite4.0-cil libmono-system-xml-linq4.0-cil libmono-system-io-compression-filesystem4.0-cil xvfb xauth gcc"
+missing=""
+for p in $PKGS; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
+if [ -n "$missing" ]; then
+  SUDO=""; [ "$(id -u)" = 0 ] || SUDO=sudo
+  $SUDO apt-get update && DEBIAN_FRONTEND=noninteractive $SUDO apt-get install -y $missing || exit 1
+fi
+dotnet build tests/Dorvalin.Tests.vbproj -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
+RUNNER="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+export MONO_IOMAP=all LANG=it_IT.UTF-8
+OUT=$(mktemp)
+xvfb-run -a -s "-screen 0 480x640x24" mono "$RUNNER" tests/bin/Debug/Dorvalin.Tests.dll -noshadow -parallel none "$@" 2>&1 | tee "$OUT"
+total=$(grep -oE "Total: [0-9]+" "$OUT" | tail -1 | grep -oE "[0-9]+")
+failed=$(grep -oE "Failed: [0-9]+" "$OUT" | tail -1 | grep -oE "[0-9]+")
+errors=$(grep -oE "Errors: [0-9]+" "$OUT" | tail -1 | grep -oE "[0-9]+")
+skipped=$(grep -oE "Skipped: [0-9]+" "$OUT" | tail -1 | grep -oE "[0-9]+")
+rm -f "$OUT"
+total=${total:-0}; failed=$(( ${failed:-1} + ${errors:-0} )); skipped=${skipped:-0}
+echo "$(( total - failed - skipped )) passed, $failed failed"
+[ "$failed" = 0 ] && [ "$total" -gt 0 ]
