@@ -1,6 +1,7 @@
 ' Stand-in for System.Data.SqlServerCe (SQL Server Compact), written over SQLite through
-' Mono.Data.Sqlite: SqlCeCommand with its parameters. Each execution runs on a SQLite command of
-' its own, so a reader stays usable after its SqlCeCommand is disposed.
+' Mono.Data.Sqlite: SqlCeCommand with its parameters. The text goes through SqlCeDialect.Rewrite;
+' each execution runs on a SQLite command of its own, so a reader stays usable after its
+' SqlCeCommand is disposed.
 Namespace System.Data.SqlServerCe
 
     Public Class SqlCeCommand
@@ -23,30 +24,57 @@ Namespace System.Data.SqlServerCe
             Me.Connection = connection
         End Sub
 
-        Private Function NuovoComando(ByVal sql As String) As SqliteCommand
+        Private Function NewCommand(ByVal sql As String) As SqliteCommand
             Dim cmd As New SqliteCommand(sql, Connection.Sqlite)
             For Each p As SqlCeParameter In Parameters
-                cmd.Parameters.AddWithValue(p.ParameterName, p.Value)
+                cmd.Parameters.AddWithValue(p.ParameterName, ParameterValue(p.Value))
             Next
             Return cmd
         End Function
 
-        Public Function ExecuteNonQuery() As Integer
+        ''' <summary>
+        ''' Runs every statement the text becomes but the last, whose SQLite command is returned;
+        ''' after DDL the table's triggers are made again.
+        ''' </summary>
+        Private Function Prepare(ByRef rows As Integer) As SqliteCommand
+            Dim table As String = Nothing
+            Dim statements As List(Of String) = Rewrite(CommandText, table)
             Try
-                Using cmd As SqliteCommand = NuovoComando(CommandText)
-                    Return cmd.ExecuteNonQuery()
+                For i As Integer = 0 To statements.Count - 2
+                    Using cmd As SqliteCommand = NewCommand(statements(i))
+                        rows = cmd.ExecuteNonQuery()
+                    End Using
+                Next
+                If table Is Nothing Then Return NewCommand(statements(statements.Count - 1))
+                Using cmd As SqliteCommand = NewCommand(statements(statements.Count - 1))
+                    rows = cmd.ExecuteNonQuery()
                 End Using
+                MakeTriggers(Connection.Sqlite, table)
+                Return Nothing
             Catch ex As SqliteException
                 Throw New SqlCeException(ex.Message, ex)
             End Try
         End Function
 
+        Public Function ExecuteNonQuery() As Integer
+            Dim rows As Integer = -1
+            Dim cmd As SqliteCommand = Prepare(rows)
+            If cmd Is Nothing Then Return rows
+            Try
+                Return cmd.ExecuteNonQuery()
+            Catch ex As SqliteException
+                Throw New SqlCeException(ex.Message, ex)
+            Finally
+                cmd.Dispose()
+            End Try
+        End Function
+
         Public Function ExecuteReader() As SqlCeDataReader
-            Return New SqlCeDataReader(NuovoComando(CommandText))
+            Return New SqlCeDataReader(Prepare(0))
         End Function
 
         Public Function ExecuteResultSet(ByVal options As ResultSetOptions) As SqlCeResultSet
-            Return New SqlCeResultSet(NuovoComando(CommandText))
+            Return New SqlCeResultSet(Prepare(0))
         End Function
 
         ''' <summary>The first column of the first row; Nothing when there is no row.</summary>

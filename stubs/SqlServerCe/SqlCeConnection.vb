@@ -7,6 +7,11 @@ Namespace System.Data.SqlServerCe
 
         Private mConn As SqliteConnection
 
+        Shared Sub New()
+            SqliteFunction.RegisterFunction(GetType(SqlCeCollation))
+            SqliteFunction.RegisterFunction(GetType(SqlCeSum))
+        End Sub
+
         Public Property ConnectionString As String = ""
 
         Public Sub New()
@@ -59,6 +64,11 @@ Namespace System.Data.SqlServerCe
             Dim conn As New SqliteConnection("Data Source=" & file & ";FailIfMissing=True")
             Try
                 conn.Open()
+                ' One file with a rollback journal (no WAL), so the closed database copies whole;
+                ' no wait for the disk after each of the import's many single INSERTs.
+                Using cmd As New SqliteCommand("PRAGMA journal_mode = DELETE; PRAGMA synchronous = OFF", conn)
+                    cmd.ExecuteNonQuery()
+                End Using
             Catch ex As SqliteException
                 conn.Dispose()
                 Throw New SqlCeException(ex.Message, ex)

@@ -13,8 +13,9 @@ Namespace System.Data.SqlServerCe
 
         ''' <summary>
         ''' Adds the rows to the table named tableName, made when missing, with a column per result
-        ''' column not yet there; a later column of the same name gets 1, 2... after it. Rows merge
-        ''' on the table's primary key when it has one.
+        ''' column not yet there; a later column of the same name gets 1, 2... after it. A declared
+        ''' column keeps its declared type, an expression takes the widest type of its values.
+        ''' Rows merge on the table's primary key when it has one.
         ''' </summary>
         Public Function Fill(ByVal dataSet As DataSet, ByVal tableName As String) As Integer
             Dim table As DataTable
@@ -23,31 +24,54 @@ Namespace System.Data.SqlServerCe
             Else
                 table = dataSet.Tables.Add(tableName)
             End If
-            Dim righe As Integer = 0
+            Dim rows As New List(Of Object())
+            Dim names As New List(Of String)
             Using rdr As SqlCeDataReader = SelectCommand.ExecuteReader()
-                Dim nomi As New List(Of String)
+                While rdr.Read()
+                    Dim values(rdr.FieldCount - 1) As Object
+                    For i As Integer = 0 To values.Length - 1
+                        values(i) = rdr.GetValue(i)
+                    Next
+                    rows.Add(values)
+                End While
                 For i As Integer = 0 To rdr.FieldCount - 1
-                    Dim nome As String = rdr.GetName(i)
+                    Dim name As String = rdr.GetName(i)
                     Dim n As Integer = 0
-                    While nomi.Exists(Function(x) String.Equals(x, If(n = 0, nome, nome & n), StringComparison.OrdinalIgnoreCase))
+                    While names.Exists(Function(x) String.Equals(x, If(n = 0, name, name & n), StringComparison.OrdinalIgnoreCase))
                         n += 1
                     End While
-                    If n > 0 Then nome &= n
-                    nomi.Add(nome)
-                    If Not table.Columns.Contains(nome) Then table.Columns.Add(nome, rdr.GetFieldType(i))
+                    If n > 0 Then name &= n
+                    names.Add(name)
+                    If Not table.Columns.Contains(name) Then
+                        Dim t As Type = rdr.GetFieldType(i)
+                        If rdr.IsExpression(i) AndAlso rows.Count > 0 Then t = WidestType(rows, i)
+                        table.Columns.Add(name, t)
+                    End If
                 Next
-                table.BeginLoadData()
-                While rdr.Read()
-                    Dim valori(table.Columns.Count - 1) As Object
-                    For i As Integer = 0 To nomi.Count - 1
-                        valori(table.Columns(nomi(i)).Ordinal) = rdr.GetValue(i)
-                    Next
-                    table.LoadDataRow(valori, True)
-                    righe += 1
-                End While
-                table.EndLoadData()
             End Using
-            Return righe
+            table.BeginLoadData()
+            For Each values As Object() In rows
+                Dim row(table.Columns.Count - 1) As Object
+                For i As Integer = 0 To names.Count - 1
+                    row(table.Columns(names(i)).Ordinal) = values(i)
+                Next
+                table.LoadDataRow(row, True)
+            Next
+            table.EndLoadData()
+            Return rows.Count
+        End Function
+
+        ''' <summary>Int32, Int64, Decimal, then anything else (String), by the values in column i.</summary>
+        Private Shared Function WidestType(ByVal rows As List(Of Object()), ByVal i As Integer) As Type
+            Dim order() As Type = {GetType(Integer), GetType(Long), GetType(Decimal)}
+            Dim widest As Type = Nothing
+            For Each values As Object() In rows
+                Dim t As Type = values(i).GetType()
+                If t Is GetType(DBNull) OrElse t Is widest Then Continue For
+                If widest Is Nothing OrElse Array.IndexOf(order, t) > Array.IndexOf(order, widest) OrElse Array.IndexOf(order, t) < 0 Then widest = t
+                If Array.IndexOf(order, widest) < 0 Then Exit For
+            Next
+            Return If(widest, GetType(String))
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose

@@ -1,5 +1,6 @@
 ' Stand-in for System.Data.SqlServerCe (SQL Server Compact), written over SQLite through
-' Mono.Data.Sqlite: SqlCeDataReader and the forward-only, read-only SqlCeResultSet.
+' Mono.Data.Sqlite: SqlCeDataReader and the forward-only, read-only SqlCeResultSet. Values come
+' back typed by the columns' declared types (SqlCeDialect.ReadValue).
 Namespace System.Data.SqlServerCe
 
     Public Enum ResultSetOptions
@@ -13,6 +14,9 @@ Namespace System.Data.SqlServerCe
 
         Private mCmd As SqliteCommand
         Private mRdr As SqliteDataReader
+        Private mNames() As String
+        Private mKinds() As ColumnKind
+        Private mWidths() As Integer
 
         Friend Sub New(ByVal cmd As SqliteCommand)
             mCmd = cmd
@@ -22,7 +26,20 @@ Namespace System.Data.SqlServerCe
                 cmd.Dispose()
                 Throw New SqlCeException(ex.Message, ex)
             End Try
+            Dim n As Integer = mRdr.FieldCount
+            ReDim mNames(n - 1), mKinds(n - 1), mWidths(n - 1)
+            For i As Integer = 0 To n - 1
+                mNames(i) = mRdr.GetName(i)
+                mKinds(i) = KindOf(mRdr.GetDataTypeName(i), mWidths(i))
+            Next
         End Sub
+
+        ''' <summary>True when column i is an expression, with no declared type.</summary>
+        Friend ReadOnly Property IsExpression(ByVal i As Integer) As Boolean
+            Get
+                Return mKinds(i) = ColumnKind.Undeclared
+            End Get
+        End Property
 
         Public Function Read() As Boolean
             Try
@@ -40,28 +57,32 @@ Namespace System.Data.SqlServerCe
 
         Public ReadOnly Property FieldCount As Integer
             Get
-                Return mRdr.FieldCount
+                Return mNames.Length
             End Get
         End Property
 
         Public Function GetName(ByVal i As Integer) As String
-            Return mRdr.GetName(i)
+            Return mNames(i)
         End Function
 
         ''' <summary>The first column with this name, compared without regard to case.</summary>
         Public Function GetOrdinal(ByVal name As String) As Integer
-            For i As Integer = 0 To mRdr.FieldCount - 1
-                If String.Equals(mRdr.GetName(i), name, StringComparison.OrdinalIgnoreCase) Then Return i
+            For i As Integer = 0 To mNames.Length - 1
+                If String.Equals(mNames(i), name, StringComparison.OrdinalIgnoreCase) Then Return i
             Next
             Throw New IndexOutOfRangeException(name)
         End Function
 
         Public Function GetFieldType(ByVal i As Integer) As Type
-            Return mRdr.GetFieldType(i)
+            Select Case mKinds(i)
+                Case ColumnKind.Undeclared : Return UndeclaredType(mRdr.GetFieldType(i))
+                Case ColumnKind.Other : Return mRdr.GetFieldType(i)
+                Case Else : Return TypeOfKind(mKinds(i))
+            End Select
         End Function
 
         Public Function GetValue(ByVal i As Integer) As Object
-            Return mRdr.GetValue(i)
+            Return ReadValue(mRdr, i, mKinds(i), mWidths(i))
         End Function
 
         Default Public ReadOnly Property Item(ByVal name As String) As Object
@@ -81,27 +102,27 @@ Namespace System.Data.SqlServerCe
         End Function
 
         Public Function GetString(ByVal i As Integer) As String
-            Return CStr(GetValue(i))
+            Return DirectCast(GetValue(i), String)
         End Function
 
         Public Function GetBoolean(ByVal i As Integer) As Boolean
-            Return CBool(GetValue(i))
+            Return Convert.ToBoolean(GetValue(i))
         End Function
 
         Public Function GetInt16(ByVal i As Integer) As Short
-            Return CShort(GetValue(i))
+            Return Convert.ToInt16(GetValue(i))
         End Function
 
         Public Function GetInt32(ByVal i As Integer) As Integer
-            Return CInt(GetValue(i))
+            Return Convert.ToInt32(GetValue(i))
         End Function
 
         Public Function GetDecimal(ByVal i As Integer) As Decimal
-            Return CDec(GetValue(i))
+            Return Convert.ToDecimal(GetValue(i))
         End Function
 
         Public Function GetDateTime(ByVal i As Integer) As DateTime
-            Return CDate(GetValue(i))
+            Return DirectCast(GetValue(i), DateTime)
         End Function
 
         Public ReadOnly Property IsClosed As Boolean
