@@ -15,10 +15,6 @@ Namespace System.Data.SqlServerCe
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal commandText As String)
-            Me.CommandText = commandText
-        End Sub
-
         Public Sub New(ByVal commandText As String, ByVal connection As SqlCeConnection)
             Me.CommandText = commandText
             Me.Connection = connection
@@ -92,7 +88,6 @@ Namespace System.Data.SqlServerCe
 
     Public Class SqlCeParameter
         Public Property ParameterName As String
-        Public Property SqlDbType As SqlDbType
         Public Property Value As Object
     End Class
 
@@ -105,8 +100,9 @@ Namespace System.Data.SqlServerCe
             Return p
         End Function
 
+        ''' <summary>The type is not kept: SQLite compares the value by the column's affinity.</summary>
         Public Overloads Function Add(ByVal parameterName As String, ByVal type As SqlDbType) As SqlCeParameter
-            Dim p As New SqlCeParameter With {.ParameterName = parameterName, .SqlDbType = type}
+            Dim p As New SqlCeParameter With {.ParameterName = parameterName}
             Add(p)
             Return p
         End Function

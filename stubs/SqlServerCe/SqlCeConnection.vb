@@ -14,13 +14,6 @@ Namespace System.Data.SqlServerCe
 
         Public Property ConnectionString As String = ""
 
-        Public Sub New()
-        End Sub
-
-        Public Sub New(ByVal connectionString As String)
-            Me.ConnectionString = connectionString
-        End Sub
-
         Public ReadOnly Property State As ConnectionState
             Get
                 If mConn Is Nothing Then Return ConnectionState.Closed

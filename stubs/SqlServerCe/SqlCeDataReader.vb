@@ -5,7 +5,6 @@ Namespace System.Data.SqlServerCe
 
     Public Enum ResultSetOptions
         None = 0
-        Updatable = 1
         Scrollable = 2
     End Enum
 
@@ -66,7 +65,7 @@ Namespace System.Data.SqlServerCe
         End Function
 
         ''' <summary>The first column with this name, compared without regard to case.</summary>
-        Public Function GetOrdinal(ByVal name As String) As Integer
+        Private Function GetOrdinal(ByVal name As String) As Integer
             For i As Integer = 0 To mNames.Length - 1
                 If String.Equals(mNames(i), name, StringComparison.OrdinalIgnoreCase) Then Return i
             Next
@@ -88,12 +87,6 @@ Namespace System.Data.SqlServerCe
         Default Public ReadOnly Property Item(ByVal name As String) As Object
             Get
                 Return GetValue(GetOrdinal(name))
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal i As Integer) As Object
-            Get
-                Return GetValue(i)
             End Get
         End Property
 

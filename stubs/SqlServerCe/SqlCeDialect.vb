@@ -5,8 +5,9 @@
 '   literal and an ODBC escape {d '...'} / {t '...'} / {ts '...'} (both rewritten to that number)
 '   and a DateTime parameter all compare and sort alike; readers turn the number back into a
 '   DateTime.
-' - Text columns are declared COLLATE NOCASE, and NOCASE is redefined to ignore case and trailing
-'   blanks; nchar(n) reads back blank-padded to n.
+' - Text columns are declared COLLATE SQLCE, a collation that ignores case and trailing blanks
+'   (a name of its own, so SQLite never takes its LIKE shortcut for NOCASE columns); nchar(n)
+'   reads back blank-padded to n.
 ' - Triggers put a bit column given -1 (or any non-zero) back to 1 and a numeric column given ''
 '   to 0.
 ' - SUM adds exactly (Decimal); decimal columns read back as Decimal.
@@ -147,13 +148,13 @@ Namespace System.Data.SqlServerCe
             Return result
         End Function
 
-        ''' <summary>A column definition of a text type gets COLLATE NOCASE after its type.</summary>
+        ''' <summary>A column definition of a text type gets COLLATE SQLCE after its type.</summary>
         Private Function WithCollation(ByVal def As String) As String
             Dim m As Match = ColumnType.Match(def)
             If Not m.Success Then Return def
             Select Case m.Groups(1).Value.ToUpperInvariant()
                 Case "NCHAR", "CHAR", "NVARCHAR", "VARCHAR", "NTEXT", "TEXT"
-                    Return def.Substring(0, m.Length) & " COLLATE NOCASE" & def.Substring(m.Length)
+                    Return def.Substring(0, m.Length) & " COLLATE SQLCE" & def.Substring(m.Length)
             End Select
             Return def
         End Function
@@ -277,7 +278,7 @@ Namespace System.Data.SqlServerCe
     End Module
 
     ''' <summary>SQL Server Compact's default text comparison: case and trailing blanks ignored.</summary>
-    <SqliteFunction(Name:="NOCASE", FuncType:=FunctionType.Collation)>
+    <SqliteFunction(Name:="SQLCE", FuncType:=FunctionType.Collation)>
     Friend Class SqlCeCollation
         Inherits SqliteFunction
 

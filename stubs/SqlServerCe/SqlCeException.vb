@@ -5,7 +5,7 @@ Namespace System.Data.SqlServerCe
     Public Class SqlCeException
         Inherits System.Data.Common.DbException
 
-        Public Sub New(ByVal message As String, ByVal inner As Exception)
+        Friend Sub New(ByVal message As String, ByVal inner As Exception)
             MyBase.New(message, inner)
         End Sub
 
