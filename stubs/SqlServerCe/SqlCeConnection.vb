@@ -21,7 +21,7 @@ Namespace System.Data.SqlServerCe
             End Get
         End Property
 
-        ''' <summary>The SQLite connection under this one; Nothing while closed.</summary>
+        ''' <summary>The SQLite connection under this one; while closed, an InvalidOperationException.</summary>
         Friend ReadOnly Property Sqlite As SqliteConnection
             Get
                 If mConn Is Nothing Then Throw New InvalidOperationException("The connection is not open.")
