@@ -61,7 +61,7 @@ Namespace System.Data.SqlServerCe
             Return rows.Count
         End Function
 
-        ''' <summary>Int32, Int64, Decimal, then anything else (String), by the values in column i.</summary>
+        ''' <summary>Int32, Int64, Decimal, then anything else (String), by the values in column i; Object when all are null.</summary>
         Private Shared Function WidestType(ByVal rows As List(Of Object()), ByVal i As Integer) As Type
             Dim order() As Type = {GetType(Integer), GetType(Long), GetType(Decimal)}
             Dim widest As Type = Nothing
@@ -71,7 +71,7 @@ Namespace System.Data.SqlServerCe
                 If widest Is Nothing OrElse Array.IndexOf(order, t) > Array.IndexOf(order, widest) OrElse Array.IndexOf(order, t) < 0 Then widest = t
                 If Array.IndexOf(order, widest) < 0 Then Exit For
             Next
-            Return If(widest, GetType(String))
+            Return If(widest, GetType(Object))
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose

@@ -140,11 +140,8 @@ Namespace System.Data.SqlServerCe
                 Next
                 Return result
             End If
-            m = CreateIndex.Match(sql)
-            If m.Success Then
-                sql = CreateIndex.Replace(sql, "$1$4_$2$3$4", 1)
-            End If
-            result.Add(sql)
+            ' SQLite index names are database-wide: IX on table T becomes T_IX.
+            result.Add(CreateIndex.Replace(sql, "$1$4_$2$3$4", 1))
             Return result
         End Function
 
