@@ -7,14 +7,12 @@ Namespace System.Data.SqlServerCe
 
         Private mConn As SqliteConnection
 
+        Shared Sub New()
+            SqliteFunction.RegisterFunction(GetType(SqlCeCollation))
+            SqliteFunction.RegisterFunction(GetType(SqlCeSum))
+        End Sub
+
         Public Property ConnectionString As String = ""
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(ByVal connectionString As String)
-            Me.ConnectionString = connectionString
-        End Sub
 
         Public ReadOnly Property State As ConnectionState
             Get
@@ -23,7 +21,7 @@ Namespace System.Data.SqlServerCe
             End Get
         End Property
 
-        ''' <summary>The SQLite connection under this one; Nothing while closed.</summary>
+        ''' <summary>The SQLite connection under this one; while closed, an InvalidOperationException.</summary>
         Friend ReadOnly Property Sqlite As SqliteConnection
             Get
                 If mConn Is Nothing Then Throw New InvalidOperationException("The connection is not open.")
@@ -59,6 +57,11 @@ Namespace System.Data.SqlServerCe
             Dim conn As New SqliteConnection("Data Source=" & file & ";FailIfMissing=True")
             Try
                 conn.Open()
+                ' One file with a rollback journal (no WAL), so the closed database copies whole;
+                ' no wait for the disk after each of the import's many single INSERTs.
+                Using cmd As New SqliteCommand("PRAGMA journal_mode = DELETE; PRAGMA synchronous = OFF", conn)
+                    cmd.ExecuteNonQuery()
+                End Using
             Catch ex As SqliteException
                 conn.Dispose()
                 Throw New SqlCeException(ex.Message, ex)
