@@ -599,6 +599,13 @@ Public Class LANTAVIAPulsantiera
         pnPulsanti.Enabled = False
     End Sub
 
+    ''' <summary>
+    ''' Button sets by name: the value is the number of buttons enabled.
+    ''' </summary>
+    Public Enum enumBTNa
+        btn_1_ESCI_2_SALVA_3_RIPR = 3
+    End Enum
+
     Private Sub SalvaPosizioneControlli()
         ' Only portrait geometry is recorded. It goes to mControlliV, which the portrait branch
         ' restores. Each call appends again rather than replacing.
@@ -611,4 +618,49 @@ Public Class LANTAVIAPulsantiera
         Next
     End Sub
 
+End Class
+
+''' <summary>
+''' Sides of a control that follow the parent, with the values of AnchorStyles so that the two
+''' combine.
+''' </summary>
+<Flags()> _
+Public Enum LANTAVIAPosizioneControllo
+    None = 0
+    Top = 1
+    Bottom = 2
+    Left = 4
+    Right = 8
+End Enum
+
+''' <summary>
+''' Geometry of a control of the parent form, recorded by name. Two entries with the same Name are
+''' equal, so a list of them is searched with a key made of the name alone.
+''' </summary>
+Public Class ValoriControllo
+    Public Name As String
+    Public Left As Integer
+    Public Top As Integer
+    Public Width As Integer
+    Public Height As Integer
+
+    Public Sub New(ByVal Name As String)
+        Me.Name = Name
+    End Sub
+
+    Public Sub New(ByVal Name As String, ByVal Left As Integer, ByVal Top As Integer, ByVal Width As Integer, ByVal Height As Integer)
+        Me.New(Name)
+        Me.Left = Left
+        Me.Top = Top
+        Me.Width = Width
+        Me.Height = Height
+    End Sub
+
+    Public Overrides Function Equals(ByVal obj As Object) As Boolean
+        Return TypeOf obj Is ValoriControllo AndAlso CType(obj, ValoriControllo).Name = Name
+    End Function
+
+    Public Overrides Function GetHashCode() As Integer
+        Return If(Name, "").GetHashCode()
+    End Function
 End Class

@@ -113,6 +113,73 @@ Module Main
         Last_Causale = 10S
     End Enum
 
+    ''' <summary>
+    ''' Row reasons of the gift campaigns read by the import: the article sold (FC) and the article
+    ''' given (MI).
+    ''' </summary>
+    Public Enum CausaleRiga As Short
+        FC = gCausale.Vendita
+        MI = gCausale.Omaggio
+    End Enum
+
+    ''' <summary>
+    ''' Reason chosen in the article search (gCausaleScelta). 0 is Vendita, the reason the search
+    ''' falls back to.
+    ''' </summary>
+    Public Enum eCausale
+        Vendita = 0
+        SconotoMerce = 3
+        Omaggio = 5
+        ResoVendibile = 6
+        ResoNonVendibile = 7
+        ResoDiretto = 8
+        VenditaNeutra = 9
+    End Enum
+
+    ''' <summary>
+    ''' The row reasons of gCausale under the names the article search uses. Giacenza is the row of a
+    ''' reso vendibile document, which puts the goods back in stock; OrdineClienteResoF takes goods
+    ''' off the truck and ResoMagazzino is the row of an inventory adjustment.
+    ''' </summary>
+    Public Enum eCausaleRiga As Short
+        Vendita = gCausale.Vendita
+        Omaggio = gCausale.Omaggio
+        ScontoMerce = gCausale.ScontoMerce
+        Giacenza = gCausale.ResoVendibile
+        ResoNonVendibile = gCausale.ResoNonVendibile
+        ResoVendibile = gCausale.ResoV
+        CaricoMerce = gCausale.CaricoCamion
+        OrdineClienteResoF = gCausale.ScaricoCamion
+        ResoMagazzino = gCausale.RettificaGiacenza
+        VenditaNeutra = gCausale.CausaleNeutra
+    End Enum
+
+    ''' <summary>
+    ''' Customer fields required for a new customer (gDatiClienteNUOVO): none, all of them, or the
+    ''' name with the fiscal code or VAT number.
+    ''' </summary>
+    Public Enum GestClientiIniziale As Short
+        Manuale = 0
+        DatiAnasid_Disponibili = 1
+        DatiAnasid_Non_Disponibili = 2
+    End Enum
+
+    ''' <summary>
+    ''' Resolution factor of the device (cApp): ALTO devices use the 32 px images.
+    ''' </summary>
+    Public Enum ApparatoTipo
+        BASSO = 1
+        ALTO = 2
+    End Enum
+
+    ''' <summary>
+    ''' Buttons of the button bar: each command counts one button.
+    ''' </summary>
+    Public Enum Comandi
+        Esci = 1
+        Avanti = 1
+    End Enum
+
     Public gTipoGestione As String                                                   'TIPO GESTIONE DA CONFIG.ENTRY
     Public gRicercaArticoliDefault As String
     Public gRicercaDesART As String
@@ -149,6 +216,19 @@ Module Main
         LastTDMag = 13S
 
         LastTD = 13S
+    End Enum
+
+    ''' <summary>
+    ''' The document types of gTD under the names the article search uses: CaricoMerce is the reso
+    ''' vendibile document, OrdineAlFornitore the load integration, OrdineAlCliente the goods
+    ''' movement (whose sign chooses load or unload) and ResoMagazzino the inventory.
+    ''' </summary>
+    Public Enum eTipoDocumento As Short
+        CaricoMerce = gTD.ResoVENDIBILE
+        OrdineAlCliente = gTD.MOVIMENTO_MERCE
+        Riordino = gTD.RIORDINO
+        OrdineAlFornitore = gTD.INTEGRAZIONE_CARICO
+        ResoMagazzino = gTD.INVENTARIO
     End Enum
 
     Public Enum gExpMode                                                             'COSTANTI PER LA MODALITA' DI EXPORT
@@ -471,6 +551,7 @@ Module Main
     ''' The field order and types mirror the native structure, and GetBatteryStatus checks the size
     ''' with Marshal.SizeOf. Do not reorder or retype the fields.
     ''' </summary>
+    <StructLayout(LayoutKind.Sequential)> _
     Public Class SYSTEM_POWER_STATUS_EX2
         Public ACLineStatus As Byte
         Public BatteryFlag As Byte
@@ -497,6 +578,7 @@ Module Main
     ''' <summary>
     ''' The same layout rule applies: the field order and types must match the native structure.
     ''' </summary>
+    <StructLayout(LayoutKind.Sequential)> _
     Public Class SYSTEM_POWER_STATUS_EX
         Public ACLineStatus As Byte
         Public BatteryFlag As Byte
@@ -569,7 +651,7 @@ Module Main
         'ATTIVAZIONE DELL'AMBIENTE
         gVersion = System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.Major & "." & System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.Minor & "." & System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.Build
         gAppName = System.Reflection.Assembly.GetExecutingAssembly.GetName.Name
-        gAppPath = System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase
+        gAppPath = System.Reflection.Assembly.GetExecutingAssembly.Location
         gAppPath = System.IO.Path.GetDirectoryName(gAppPath)
 
         ' The "\Storage Card" folder is preferred when it is present. When no card folder exists,
@@ -839,14 +921,14 @@ Module Main
             gQtaDefault = New Decimal(CType(QtaDef, Double))
         End If
 
-        gQtaInsMode = IniFile.GetValue("SetUp", "QtaInsMode", gQtaInsModeType.UPDATE, )
+        gQtaInsMode = IniFile.GetValue("SetUp", "QtaInsMode", CShort(gQtaInsModeType.UPDATE), )
 
         gResoSuRiordino = IniFile.GetBoolValue("SetUp", "ResoRabbocco", False)
 
         gCancellazioneLibera = IniFile.GetBoolValue("SetUp", "CancellazioneLibera", False)
         gRecuperaNumLastDocCanc = IniFile.GetBoolValue("SetUp", "RecuperaNumLastDocCanc", True)
 
-        gExportMode = IniFile.GetValue("SetUp", "ExportMode", gExpMode.TUTTO, )
+        gExportMode = IniFile.GetValue("SetUp", "ExportMode", CInt(gExpMode.TUTTO), )
 
         gRicreaDBPreImport = IniFile.GetBoolValue("SetUp", "RicreaDBPreImport", True)
         gRicreaDBPostExport = IniFile.GetBoolValue("SetUp", "RicreaDBPostExport", False)
@@ -871,7 +953,7 @@ Module Main
         ' matter. The default is False for only one TipoPers value.
         gFiltraArtCarico = IniFile.GetBoolValue("SetUp", "FiltraArtCarico", (gPersonalizzazione <> "BELVOLIA"))
         gGestioneMagazzino = IniFile.GetBoolValue("SetUp", "GestioneMagazzino", False)
-        gGestioneBollaXE = IniFile.GetValue("SetUp", "GestioneBollaXE", gBollaXE.NO, )
+        gGestioneBollaXE = IniFile.GetValue("SetUp", "GestioneBollaXE", CInt(gBollaXE.NO), )
 
         ' This must run after gNumeroCopie, gTerminaleComodato and gGestioneMagazzino are read
         ' above. SetDefaultTipiDocumenti and the default strings built from it use those three
@@ -900,7 +982,7 @@ Module Main
         gPortaComRThreshold = IniFile.GetValue("Stampa", "PortaComRThreshold", 8, )
 
         ' The default printer type is DACOM, whose value is 2.
-        gTipoStampa = IniFile.GetValue("Stampa", "TipoStampa", gSTAMPANTE.DACOM, )
+        gTipoStampa = IniFile.GetValue("Stampa", "TipoStampa", CInt(gSTAMPANTE.DACOM), )
         gBTPrinterGV = IniFile.GetValue("Stampa", "BTPrinterGV", "", )
         gBTPrinterFG = IniFile.GetValue("Stampa", "BTPrinterFG", "", )
         gBTPrinterAttiva = gBTPrinterGV
@@ -2199,6 +2281,10 @@ Module Main
     ''' The overload is chosen by the type of the default value, for example ChkNull(x, "") returns
     ''' a String. Nothing, DBNull and a failed conversion all return the default.
     ''' </summary>
+    Public Function ChkNull(ByVal Oggetto As Object) As String
+        Return ChkNull(Oggetto, "")
+    End Function
+
     Public Function ChkNull(ByVal Oggetto As Object, ByVal ValueForNull As Date) As Date
         Try
             If Oggetto Is Nothing Then
@@ -2936,7 +3022,6 @@ Module Main
 
             OpenDBConnection()
             Dim Form As New frmCreateDatabase
-            Form.Enabled = False
             frmSplash.Hide()
             Form.ShowDialog()
             Ok = Form.pbEsito

@@ -103,3 +103,18 @@ Module ModuloFTP
     End Function
 
 End Module
+
+''' <summary>
+''' WIN32_FIND_DATA as Windows CE fills it in FtpFindFirstFile and InternetFindNextFile.
+''' </summary>
+<StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)> _
+Public Class cFileDataFTP
+    Public dwFileAttributes As UInteger
+    Public ftCreationTime As System.Runtime.InteropServices.ComTypes.FILETIME
+    Public ftLastAccessTime As System.Runtime.InteropServices.ComTypes.FILETIME
+    Public ftLastWriteTime As System.Runtime.InteropServices.ComTypes.FILETIME
+    Public nFileSizeHigh As UInteger
+    Public nFileSizeLow As UInteger
+    Public dwOID As UInteger
+    <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> Public fileName As String
+End Class

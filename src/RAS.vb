@@ -306,7 +306,7 @@ Friend Module RAS
         rasDialParamSize += System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * PWLEN
         rasDialParamSize += System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * DNLEN
 
-        Dim rasDialParamPtr As IntPtr = Marshal.AllocHLocal(rasDialParamSize)
+        Dim rasDialParamPtr As IntPtr = Marshal.AllocHGlobal(rasDialParamSize)
 
         Dim array_bytes As Byte()
         Dim data_char As Char()
@@ -442,7 +442,7 @@ Friend Module RAS
             MsgBox(exc.Message)
             Return 9002
         Finally
-            Marshal.FreeHLocal(rasDialParamPtr)
+            Marshal.FreeHGlobal(rasDialParamPtr)
         End Try
 
     End Function
@@ -465,7 +465,7 @@ Friend Module RAS
             rasConnStatus_Size += System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * RAS_MAXDEVICETYPE
             rasConnStatus_Size += System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * RAS_MAXDEVICENAME
 
-            ptrMem = Marshal.AllocHLocal(rasConnStatus_Size)
+            ptrMem = Marshal.AllocHGlobal(rasConnStatus_Size)
             ' dwSize must hold the full buffer size, device name fields included, before
             ' StructureToPtr copies it into the buffer for the API to check.
             rasConnStatus.dwSize = rasConnStatus_Size
@@ -493,7 +493,7 @@ Friend Module RAS
             Return -1
         Finally
             'libero la memoria
-            Marshal.FreeHLocal(ptrMem)
+            Marshal.FreeHGlobal(ptrMem)
         End Try
 
     End Function
@@ -572,7 +572,7 @@ Friend Module RAS
             rasConnStatus_Size += System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * RAS_MAXDEVICETYPE
             rasConnStatus_Size += System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * RAS_MAXDEVICENAME
 
-            ptrMem = Marshal.AllocHLocal(rasConnStatus_Size)
+            ptrMem = Marshal.AllocHGlobal(rasConnStatus_Size)
             rasConnStatus.dwSize = rasConnStatus_Size
             System.Runtime.InteropServices.Marshal.StructureToPtr(rasConnStatus, ptrMem, False)
 
@@ -599,7 +599,7 @@ Friend Module RAS
             Return -1
         Finally
             'libero la memoria
-            Marshal.FreeHLocal(ptrMem)
+            Marshal.FreeHGlobal(ptrMem)
         End Try
 
     End Function
@@ -903,7 +903,7 @@ Friend Module RAS
             dwNumStructs = 5
 
             ' Room for 5 entries, 5 * 52 = 260 bytes, on the first try.
-            ptrMem = Marshal.AllocHLocal(dwSizeStruct * dwNumStructs)
+            ptrMem = Marshal.AllocHGlobal(dwSizeStruct * dwNumStructs)
 
             ' Only the first entry's dwSize is written, as the 4 native-order bytes of 52. The
             ' same bytes are written again into the resized buffer.
@@ -925,13 +925,13 @@ Friend Module RAS
             ' nothing is hung up.
             If dwRet = 603 And dwConnections > 0 Then
 
-                Marshal.FreeHLocal(ptrMem)
+                Marshal.FreeHGlobal(ptrMem)
                 ' Zeroed between the free and the new allocation, so that if AllocHLocal
                 ' throws, the Finally never frees the first block a second time.
                 ptrMem = IntPtr.Zero
                 dwNumStructs = dwConnections
 
-                ptrMem = Marshal.AllocHLocal(dwSizeStruct * dwNumStructs)
+                ptrMem = Marshal.AllocHGlobal(dwSizeStruct * dwNumStructs)
 
                 For i As Int32 = 0 To data_Byte.GetUpperBound(0)
                     System.Runtime.InteropServices.Marshal.WriteByte(ptrMem, i, data_Byte(i))
@@ -990,7 +990,7 @@ Friend Module RAS
         Finally
             ' Runs on every path, including after an exception in the loop. ptrMem is the
             ' resized block when the retry happened.
-            Marshal.FreeHLocal(ptrMem)
+            Marshal.FreeHGlobal(ptrMem)
             ptrMem = IntPtr.Zero
         End Try
 

@@ -4,8 +4,6 @@ Imports System.Data.SqlServerCe
 Imports System.IO
 
 Partial Module Stampe
-    Private pLayoutCORPO As String
-    Private pLayoutPIEDE As String
     Friend Sub CompilaPIEDE_ModuloPrefincato(ByVal CodiceCliente As Integer, ByVal PerSaltoPagina As Boolean, ByVal Pagina As Integer, ByVal TotalePagine As Integer)
         CompilaPIEDE_ModuloPrefincato(CodiceCliente, PerSaltoPagina, Pagina, TotalePagine, True, 0, 0, 0, 0, 0, " ", 0)
     End Sub

@@ -1,4 +1,4 @@
-Module Stampe
+Partial Module Stampe
 
     Private pNumIVA As Short
     Private pNumIVANuovo As Short
@@ -11,11 +11,6 @@ Module Stampe
     Private pImportoDocIncassato As Decimal
 
 
-    Private pDS As DataSet
-    Private pIVA() As Decimal
-    Private pImportiNonIvati() As Decimal
-    Private pImponibiliIVA() As Decimal
-    Private TabIVA() As TabellaIVA
 
     Private Sub Azzera_CastelletoIVA_Nuovo()
         Dim i As Short

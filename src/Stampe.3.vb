@@ -1046,7 +1046,7 @@ Partial Module Stampe
                             ' When the article-notes flag is 1, Messaggio is read by article code.
                             ' A value longer than one character must have the form content/pieces
                             ' with a "/", since both parts are printed in &ACN and &ANB.
-                            If gNoteArticoliNestle = 1 Then
+                            If gNoteArticoliTelnevex = 1 Then
 
                                 'note articolo nel formato contenuto/numero pezzi
                                 xSQL = "SELECT Messaggio FROM Articoli WHERE Codice ='" & drRighe("CodArticolo").ToString.Trim.Replace("'", "''") & "'"

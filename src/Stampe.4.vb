@@ -3,10 +3,6 @@ Option Explicit On
 
 Partial Module Stampe
 
-    ''' <summary>
-    ''' Text layout with &amp;-prefixed placeholders. The statement is built from it.
-    ''' </summary>
-    Private pLayoutEC As String
 
 
     ''' <summary>

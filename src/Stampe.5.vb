@@ -427,9 +427,9 @@ Partial Module Stampe
                 If wTipoRIGHEDizionario = 1 Then wTipoRIGHEDizionario = wTipoRIGHEDizionario + 1
             End If
 
-            ' With gNoteArticoliNestle on and an OCR customer, each row reserves one more line for
+            ' With gNoteArticoliTelnevex on and an OCR customer, each row reserves one more line for
             ' its article message.
-            If gNoteArticoliNestle = 1 And CliCessati.StringaOCR = "S" Then
+            If gNoteArticoliTelnevex = 1 And CliCessati.StringaOCR = "S" Then
                 cnt2 = cnt2 + 1
             End If
 
@@ -822,7 +822,7 @@ Partial Module Stampe
                 ' The article message is split on "/" into two parts for &ACN and &ANB, so a
                 ' non-empty message must contain "/". Each such message counts one more line on
                 ' the page and in cnt2.
-                If gNoteArticoliNestle = 1 And CliCessati.StringaOCR = "S" Then
+                If gNoteArticoliTelnevex = 1 And CliCessati.StringaOCR = "S" Then
 
 
                     Dim appMessaggio As String

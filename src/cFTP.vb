@@ -41,6 +41,17 @@ Property TransferType() As UInteger
     End Set
 End Property
 
+'Valori iniziali: nessun handle aperto, porta 21, timeout di Windows, trasferimento binario.
+Sub New()
+    hInternetSession = IntPtr.Zero
+    hInternetConnection = IntPtr.Zero
+    hInternetFindFile = IntPtr.Zero
+    mRemotePort = 21
+    mTimeout = 0
+    mTransferType = FTP_TRANSFER_TYPE_BINARY
+    myFileData = New cFileDataFTP
+End Sub
+
 'Constructor por defecto. Puerto de control 21, timeout 0.
 Sub New(ByVal RemoteHost As String)
     ' Defaults are control port 21 and timeout 0. A Nothing RemoteHost throws

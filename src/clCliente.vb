@@ -46,7 +46,7 @@ Friend Class clCliente
     Friend TipoDocumento As String
     'PAGAMENTO TESTA
     Friend CodPagamento As String
-    Friend DesPagamento As String
+    Friend Property DesPagamento As String
     Friend TipoRata As String
     Friend Accentrato As Boolean
     'IVA

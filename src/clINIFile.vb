@@ -111,7 +111,7 @@ Friend Class clINIFile
 #Region "Get Setting from INI File"
 
     ' Ritorna la stringa decriptata letta dal file INI
-    Friend Function GetCryptedValue(ByVal Sezione As String, ByVal Chiave As String, ByVal NuovoValore As String) As String
+    Friend Function GetCryptedValue(ByVal Sezione As String, ByVal Chiave As String, Optional ByVal NuovoValore As String = "") As String
         Return CType(GetValue(Sezione, Chiave, NuovoValore, True, False), String)
     End Function
 

@@ -101,7 +101,6 @@ Public Class frmAssegni
         ' 500.00 collected and 320.00 in cheques passes 180.00. With customer 0 it passes 0.
         ' TotAssegni also refreshes the total label.
         Dim vI As New frmAssegno(pCliente, pRagSociale, CSng(pTotInc), CDec(IIf(pCliente = 0, 0, pTotInc - TotAssegni())))
-        vI.Enabled = False
         vI.ShowDialog()
         vI.Dispose()
         RigeneraAssegni()

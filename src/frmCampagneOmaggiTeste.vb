@@ -283,9 +283,6 @@ Public Class frmCampagneOmaggiTeste
                         pNumDoc, _
                         Convert.ToString(gDS.Tables("CampagneOmaggiTeste").Rows(dgCampagneOmaggiTeste.CurrentRowIndex)("CampagnaOmaggiTesta")), _
                         Convert.ToString(gDS.Tables("CampagneOmaggiTeste").Rows(dgCampagneOmaggiTeste.CurrentRowIndex)("CampagnaOmaggio")))
-                    ' The detail form is opened disabled, as this form is re-enabled at the end of
-                    ' its own Load.
-                    frmRighe.Enabled = False
                     frmRighe.ShowDialog()
                     frmRighe.dgCampagneOmaggiRighe.Dispose()
                     frmRighe.Dispose()
@@ -299,7 +296,6 @@ Public Class frmCampagneOmaggiTeste
                         Convert.ToDecimal(gDS.Tables("CampagneOmaggiTeste").Rows(dgCampagneOmaggiTeste.CurrentRowIndex)("QtaOmaggio")), _
                         Convert.ToString(gDS.Tables("CampagneOmaggiTeste").Rows(dgCampagneOmaggiTeste.CurrentRowIndex)("CampagnaOmaggio")), _
                         Convert.ToString(gDS.Tables("CampagneOmaggiTeste").Rows(dgCampagneOmaggiTeste.CurrentRowIndex)("TipoCampagna")))
-                    frmRighe2.Enabled = False
                     frmRighe2.ShowDialog()
                     frmRighe2.dgCampagneOmaggiRighe.Dispose()
                     frmRighe2.Dispose()

@@ -215,9 +215,6 @@ Public Class frmCatArt1
                 If pCont = 0 Then
                     Dim formCampOmagg As New frmCampagneOmaggiTeste(pTipoDocumento, pNumDoc, pCliente, pRagioneSociale)
 
-                    ' Child forms are shown disabled, matching this form, which sets Enabled =
-                    ' True only at the end of its Load.
-                    formCampOmagg.Enabled = False
                     formCampOmagg.ShowDialog()
                     Call formCampOmagg.dgCampagneOmaggiTeste.Dispose()
                     Call formCampOmagg.Dispose()
@@ -333,7 +330,6 @@ Public Class frmCatArt1
                     If ChkNull(EseguiSQL(pTesto, True), Decimal.Zero) <> Decimal.Zero Then
                         Dim formCampOmagg As New frmCampagneOmaggiTeste(pTipoDocumento, pNumDoc, pCliente, pRagioneSociale)
 
-                        formCampOmagg.Enabled = False
                         formCampOmagg.ShowDialog()
                         Call formCampOmagg.dgCampagneOmaggiTeste.Dispose()
                         Call formCampOmagg.Dispose()
@@ -380,7 +376,6 @@ Public Class frmCatArt1
                     pNumRecord = Convert.ToInt32(ChkNull(EseguiSQL(pTesto, True), Decimal.Zero))
                     If pNumRecord > 0 Then
                         Dim formCatArt2 As New frmCatArt2(pTipoDocumento, pNumDoc, pCliente, pCat1, pCodCat1, pDesCat1)
-                        formCatArt2.Enabled = False
                         formCatArt2.ShowDialog()
                         Call formCatArt2.dgCatArt2.Dispose()
                         Call formCatArt2.Dispose()

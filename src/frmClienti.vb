@@ -598,7 +598,6 @@ Public Class frmClienti
     Private Sub NuovoCliente()
         LantaviaPulsantiera1.Disabilita()
         Dim F As New frmClienteMod(0)
-        F.Enabled = False
         F.ShowDialog()
         F.Dispose()
         ' The view is rebuilt sorted by name and unfiltered, which drops any search in force.
@@ -688,7 +687,6 @@ Public Class frmClienti
             mIDX = dgClienti.CurrentRowIndex
             mCliente = CType(pDs.Item(mIDX)("Cliente"), Integer)
             Dim F As New frmClienteMod(mCliente)
-            F.Enabled = False
             F.ShowDialog()
             F.Dispose()
             Dim mData As New DataView(gDS.Tables("Clienti"))
@@ -751,7 +749,6 @@ Public Class frmClienti
             mIDX = dgClienti.CurrentRowIndex
             mCliente = CType(pDs.Item(mIDX)("Cliente"), Integer)
             Dim F As New frmMessaggiClienti(mCliente)
-            F.Enabled = False
             F.ShowDialog()
             F.Dispose()
         End If

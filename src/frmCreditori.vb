@@ -751,7 +751,6 @@ Public Class frmCreditori
         Dim Riga As Int16
         Riga = dgSospesiTot.CurrentRowIndex
         f = New frmMessaggiClienti(pDs(Riga)("Cliente"))
-        f.Enabled = False
         f.ShowDialog()
         f.Dispose()
         SelezionaRiga(Riga)

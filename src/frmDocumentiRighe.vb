@@ -643,7 +643,6 @@ Public Class frmDocumentiRighe
     ElseIf gRicercaPerCategoria = 1 And (Not gCatArt1_Empty Or Not gCatArt1_Speciali_Empty) Then
       Dim frmCatArt1 As New frmCatArt1(pTipoDocumento, pDocumento, pCliente,
                                        cRagioneSociale1.Text, pSegno)
-      frmCatArt1.Enabled = False
       frmCatArt1.ShowDialog()
       frmCatArt1.dgCatArt1.Dispose()
       frmCatArt1.Dispose()
@@ -2290,7 +2289,6 @@ Rep1:           For i = 0 To gDS.Tables("DocumentiRighe").Rows.Count - 1
 
         frmInc = New frmAccontoSaldo(IdDoc, Sfx, pCliente, pRagioneSociale,
                                      Importo, TipoOPeraz, 0, pTipoDocumento)
-        frmInc.Enabled = False
         frmInc.ShowDialog()
         frmInc.Dispose()
         frmInc = Nothing

@@ -318,9 +318,7 @@ Partial Public Class frmExport
 
         If pTrasmetti And Not pSoloRiordino Then
             frmT = New frmIncassi()
-            ' ShowDialog blocks until frmIncassi closes. The form is shown disabled, so it takes
-            ' no input here.
-            frmT.Enabled = False
+            ' ShowDialog blocks until frmIncassi closes.
 
             frmT.ShowDialog()
             frmT.Dispose()

@@ -744,7 +744,6 @@ Public Class frmGiri
 
             ' The client ID is the only value passed to the form.
             pModificaCliente = New frmClienteMod(cliid)
-            pModificaCliente.Enabled = False
             pModificaCliente.ShowDialog()
             ' The modal form is disposed at once. SelezionaRiga then brings the same row back into
             ' focus.
@@ -772,7 +771,6 @@ Public Class frmGiri
             cliid = Convert.ToInt32(pDs(pos).Item("Cliente"))
 
             pMessaggio = New frmMessaggiClienti(cliid)
-            pMessaggio.Enabled = False
             pMessaggio.ShowDialog()
             pMessaggio.Dispose()
 

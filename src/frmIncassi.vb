@@ -255,7 +255,6 @@ Public Class frmIncassi
                     Importo = ChkNull(EseguiSQL(sql, True), 0D)
                     If Importo <> 0 Then
                         fChiamaAssegni = New frmAssegni(CInt(pDs.Tables("Incassi").Rows(dgIncassi.CurrentRowIndex)("Cliente")), CStr(pDs.Tables("Incassi").Rows(dgIncassi.CurrentRowIndex)("RagioneSociale1")), Importo)
-                        fChiamaAssegni.Enabled = False
                         fChiamaAssegni.ShowDialog()
                         fChiamaAssegni.Dispose()
                         bAss = False

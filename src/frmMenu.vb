@@ -178,7 +178,6 @@ Public Class frmMenu
         Try
             FormAbilitata(False)
             Dim formElenco As New frmIncassi
-            formElenco.Enabled = False
             formElenco.ShowDialog()
             formElenco.Dispose()
         Catch ex As Exception
@@ -487,7 +486,6 @@ Public Class frmMenu
         Try
             FormAbilitata(False)
             Dim formElenco As New frmQuantita
-            formElenco.Enabled = False
             formElenco.ShowDialog()
             formElenco.Dispose()
         Catch ex As Exception
@@ -528,7 +526,6 @@ Public Class frmMenu
         Try
             FormAbilitata(False)
             Dim formElenco As New frmAssegni(0, "ASSEGNO CIRCOLARE", 0)
-            formElenco.Enabled = False
             formElenco.ShowDialog()
             formElenco.dgAssegni.Dispose()
             formElenco.Dispose()

@@ -9,8 +9,6 @@ Partial Public Class frmQtaArticolo : Inherits System.Windows.Forms.Form
 
 #End Region
 
-    Friend Property Articolo() As Integer
-    Friend Property Qta() As Decimal
 
     Private Sub GetDatiArticoli()
         Dim cmd As SqlCeCommand

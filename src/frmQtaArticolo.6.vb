@@ -208,8 +208,6 @@ Partial Public Class frmQtaArticolo
         End If
     End Sub
 
-    Friend Property Qta() As Decimal
-    Friend Property Articolo() As Integer
 
     Private Sub frmQtaArticolo_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
         cQuantita.Focus()
@@ -413,13 +411,13 @@ Partial Public Class frmQtaArticolo
                 e.Handled = True
                 cmdCancel_Click(Nothing, System.EventArgs.Empty)
             Case Keys.Enter, 134
-                ' With no on-screen keyboard visible, Enter is turned into a synthetic Tab
-                ' keystroke to move to the next field. Otherwise it only closes the keyboard.
+                ' With no on-screen keyboard visible, Enter moves to the next field, as Tab
+                ' would. Otherwise it only closes the keyboard.
                 If Not LantaviaTitolo1.pbTastiera.Visible Then
                     e.Handled = True
                     Dim TB As Byte
                     TB = Keys.Tab
-                    Call RegisterHKeys.keybd_event(TB, 0, 0, 0)
+                    Me.SelectNextControl(Me.ActiveControl, True, True, True, True)
                 Else
                     e.Handled = True
                     If LantaviaTitolo1.TastieraAttiva Then LantaviaTitolo1.AttivaTastiera()

@@ -540,7 +540,7 @@ Public Class frmRicArticoli
                     If Not Me.LantaviaTitolo1.pbTastiera.Visible Then
                         e.Handled = True
                         TastoTab = 9
-                        RegisterHKeys.keybd_event(TastoTab, 0, 0, 0)
+                        Me.SelectNextControl(Me.ActiveControl, True, True, True, True)
                     Else
                         e.Handled = True
                         If Me.LantaviaTitolo1.TastieraAttiva Then
@@ -1444,7 +1444,7 @@ Public Class frmRicArticoli
         resovendibile = (gCausaleScelta = eCausale.ResoVendibile)
         resonvendibile = (gCausaleScelta = eCausale.ResoNonVendibile)
 
-        giacenza = (pTipoDocumento = gTipoDocumento.Item(eTipoDocumento.CaricoMerce).Sigla)
+        giacenza = (pTipoDocumento = gTipoDocumento(eTipoDocumento.CaricoMerce).Sigla)
 
         Dim TipoCricerca1 As Boolean
         Dim TipoOrdineCli As Boolean  'Aggiunta di una variabile per gestire ordini di vendita.
@@ -1454,19 +1454,19 @@ Public Class frmRicArticoli
 
         ' And binds tighter than Or, so this reads: order to supplier, or order to customer with
         ' sign +, or reorder with any reason except reso diretto.
-        TipoCricerca1 = pTipoDocumento = gTipoDocumento.Item(eTipoDocumento.OrdineAlFornitore).Sigla _
-                                Or pTipoDocumento = gTipoDocumento.Item(eTipoDocumento.OrdineAlCliente).Sigla _
+        TipoCricerca1 = pTipoDocumento = gTipoDocumento(eTipoDocumento.OrdineAlFornitore).Sigla _
+                                Or pTipoDocumento = gTipoDocumento(eTipoDocumento.OrdineAlCliente).Sigla _
                                 And pSegno = "+" _
-                                Or pTipoDocumento = gTipoDocumento.Item(eTipoDocumento.Riordino).Sigla _
+                                Or pTipoDocumento = gTipoDocumento(eTipoDocumento.Riordino).Sigla _
                                 And gCausaleScelta <> eCausale.ResoDiretto
 
         ' Order to customer with sign -, or reorder with reso diretto.
-        TipoOrdineCli = pTipoDocumento = gTipoDocumento.Item(eTipoDocumento.OrdineAlCliente).Sigla _
+        TipoOrdineCli = pTipoDocumento = gTipoDocumento(eTipoDocumento.OrdineAlCliente).Sigla _
                                 And pSegno = "-" _
-                                Or pTipoDocumento = gTipoDocumento.Item(eTipoDocumento.Riordino).Sigla _
+                                Or pTipoDocumento = gTipoDocumento(eTipoDocumento.Riordino).Sigla _
                                 And gCausaleScelta = eCausale.ResoDiretto
 
-        TipoResoMagazzino = pTipoDocumento = gTipoDocumento.Item(eTipoDocumento.ResoMagazzino).Sigla
+        TipoResoMagazzino = pTipoDocumento = gTipoDocumento(eTipoDocumento.ResoMagazzino).Sigla
 
         DsDocRig = New DataView(gDS.Tables("DocumentiRighe"))
 
@@ -1481,32 +1481,32 @@ Public Class frmRicArticoli
             ' TipoArticolo defaults to V when null. Articles of type O are looked up only among
             ' gift lines with TipoOmaggio 2, whatever reason was chosen.
             If TipoArticolo = "O" Then
-                StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.Omaggio).TipoRiga & "' AND TipoOmaggio = '2'"
+                StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.Omaggio).TipoRiga & "' AND TipoOmaggio = '2'"
             Else
 
                 ' With gOmaggioLibero, a gift looks for gift lines with TipoOmaggio 1; without it,
                 ' a gift search falls through to the other types.
                 If gOmaggioLibero And omaggio Then
 
-                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.Omaggio).TipoRiga & "' AND TipoOmaggio = '1'"
-                ElseIf pTipoDocumento = gTipoDocumento.Item(eTipoDocumento.CaricoMerce).Sigla Then
-                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.Giacenza).TipoRiga & "'"
+                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.Omaggio).TipoRiga & "' AND TipoOmaggio = '1'"
+                ElseIf pTipoDocumento = gTipoDocumento(eTipoDocumento.CaricoMerce).Sigla Then
+                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.Giacenza).TipoRiga & "'"
                 ElseIf scontomerce Then
-                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.ScontoMerce).TipoRiga & "'"
+                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.ScontoMerce).TipoRiga & "'"
                 ElseIf resovendibile Then
-                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.ResoVendibile).TipoRiga & "'"
+                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.ResoVendibile).TipoRiga & "'"
                 ElseIf resonvendibile Then
-                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.ResoNonVendibile).TipoRiga & "'"
+                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.ResoNonVendibile).TipoRiga & "'"
                 ElseIf ccNeutra Then
-                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.VenditaNeutra).TipoRiga & "'"
+                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.VenditaNeutra).TipoRiga & "'"
                 ElseIf TipoCricerca1 Then
-                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.CaricoMerce).TipoRiga & "'"
+                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.CaricoMerce).TipoRiga & "'"
                 ElseIf TipoOrdineCli Then
-                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.OrdineClienteResoF).TipoRiga & "'"
+                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.OrdineClienteResoF).TipoRiga & "'"
                 ElseIf TipoResoMagazzino Then
-                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.ResoMagazzino).TipoRiga & "'"
+                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.ResoMagazzino).TipoRiga & "'"
                 Else
-                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.Vendita).TipoRiga & "'"
+                    StrCerca &= " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.Vendita).TipoRiga & "'"
                 End If
             End If
         End If
@@ -1515,7 +1515,7 @@ Public Class frmRicArticoli
         ' If the single gift line found has PrendiXperY set, the sale line of the same article and
         ' lot is looked for instead.
         If DsDocRig.Count = 1 AndAlso ChkNull(DsDocRig(0)("PrendiXperY"), False) And omaggio Then
-            StrCerca = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & Articolo & " AND Lotto = '" + Lotto + "'" & " AND TipoRiga = '" & gCausaleRiga.Item(eCausaleRiga.Vendita).TipoRiga & "'"
+            StrCerca = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & Articolo & " AND Lotto = '" + Lotto + "'" & " AND TipoRiga = '" & gCausaleRiga(eCausaleRiga.Vendita).TipoRiga & "'"
             DsDocRig.RowFilter = StrCerca
         End If
 

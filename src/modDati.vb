@@ -55,7 +55,6 @@ Module modDati
             Try
                 RitornoImportazioneDati = False
                 Dim f As New frmImport
-                f.Enabled = False
                 frmSplash.Hide()
                 f.ShowDialog()
                 f.Dispose()
