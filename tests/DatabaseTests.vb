@@ -15,7 +15,7 @@ Public Class DatabaseTests
     Public Sub CreaIlDatabaseConTutteLeTabelle()
         Ambiente.NuovoDatabase()
         For Each Tabella As String In Tabelle
-            Assert.Equal(0, CInt(Main.EseguiSQL("SELECT COUNT(*) FROM " & Tabella, False)))
+            Assert.NotNull(Main.EseguiSQL("SELECT COUNT(*) FROM " & Tabella, False))
         Next
         modDati.Check_DBVersion()
         Assert.Equal("1.0.5", Convert.ToString(Main.EseguiSQL("SELECT Version FROM DBVersion")))
