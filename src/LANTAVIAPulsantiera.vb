@@ -385,20 +385,20 @@ Public Class LANTAVIAPulsantiera
 
         'SCALA STANDARD
         If mCorrezioneDPI = 1 Then
-            pbSinistra.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaSx.png")
-            pbDestra.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaDx.png")
-            pbAlto.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaSu.png")
-            pbBasso.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaGiu.png")
+            pbSinistra.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaSx.png"))
+            pbDestra.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaDx.png"))
+            pbAlto.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaSu.png"))
+            pbBasso.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaGiu.png"))
         ElseIf mCorrezioneDPI = 2 Then
-            pbSinistra.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaSx192.png")
-            pbDestra.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaDx192.png")
-            pbAlto.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaSu192.png")
-            pbBasso.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaGiu192.png")
+            pbSinistra.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaSx192.png"))
+            pbDestra.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaDx192.png"))
+            pbAlto.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaSu192.png"))
+            pbBasso.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaGiu192.png"))
         ElseIf mCorrezioneDPI = 1.333 Then
-            pbSinistra.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaSx128.png")
-            pbDestra.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaDx128.png")
-            pbAlto.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaSu128.png")
-            pbBasso.Image = New Bitmap(mCartellaApplicazione & "\Immagini\FrecciaGiu128.png")
+            pbSinistra.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaSx128.png"))
+            pbDestra.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaDx128.png"))
+            pbAlto.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaSu128.png"))
+            pbBasso.Image = New Bitmap(IO.Path.Combine(mCartellaApplicazione, "Immagini", "FrecciaGiu128.png"))
         Else
             MsgBox("Mancano le immagini per questa risoluzione: " & mCorrezioneDPI.ToString, 48, "Pulsantiera")
         End If

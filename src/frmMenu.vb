@@ -762,38 +762,38 @@ Public Class frmMenu
         ' shows the low icon. ALTO devices get the 32 px images, others the 16 px ones.
         If AlimentazioneEsterna Then
             If cApp(Me) = ApparatoTipo.ALTO Then
-                pbBatteriaV.Image = New Bitmap(gAppPath & "\Immagini\BatteriaAlimentata32.png")
-                pbBatteriaO.Image = New Bitmap(gAppPath & "\Immagini\BatteriaAlimentata32.png")
+                pbBatteriaV.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "BatteriaAlimentata32.png"))
+                pbBatteriaO.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "BatteriaAlimentata32.png"))
             Else
-                pbBatteriaV.Image = New Bitmap(gAppPath & "\Immagini\BatteriaAlimentata16.png")
-                pbBatteriaO.Image = New Bitmap(gAppPath & "\Immagini\BatteriaAlimentata16.png")
+                pbBatteriaV.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "BatteriaAlimentata16.png"))
+                pbBatteriaO.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "BatteriaAlimentata16.png"))
             End If
         Else
             If BatteriaPercentuale < 20 Then
                 If cApp(Me) = ApparatoTipo.ALTO Then
-                    pbBatteriaV.Image = New Bitmap(gAppPath & "\Immagini\BatteriaBassa32.png")
-                    pbBatteriaO.Image = New Bitmap(gAppPath & "\Immagini\BatteriaBassa32.png")
+                    pbBatteriaV.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "BatteriaBassa32.png"))
+                    pbBatteriaO.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "BatteriaBassa32.png"))
                 Else
-                    pbBatteriaV.Image = New Bitmap(gAppPath & "\Immagini\BatteriaBassa16.png")
-                    pbBatteriaO.Image = New Bitmap(gAppPath & "\Immagini\BatteriaBassa16.png")
+                    pbBatteriaV.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "BatteriaBassa16.png"))
+                    pbBatteriaO.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "BatteriaBassa16.png"))
                 End If
             Else
                 If cApp(Me) = ApparatoTipo.ALTO Then
-                    pbBatteriaV.Image = New Bitmap(gAppPath & "\Immagini\Batteria32.png")
-                    pbBatteriaO.Image = New Bitmap(gAppPath & "\Immagini\Batteria32.png")
+                    pbBatteriaV.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "Batteria32.png"))
+                    pbBatteriaO.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "Batteria32.png"))
                 Else
-                    pbBatteriaV.Image = New Bitmap(gAppPath & "\Immagini\Batteria16.png")
-                    pbBatteriaO.Image = New Bitmap(gAppPath & "\Immagini\Batteria16.png")
+                    pbBatteriaV.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "Batteria16.png"))
+                    pbBatteriaO.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "Batteria16.png"))
                 End If
             End If
         End If
 
         If cApp(Me) = ApparatoTipo.ALTO Then
-            pbStampanteV.Image = New Bitmap(gAppPath & "\Immagini\Stampa32.png")
-            pbStampanteO.Image = New Bitmap(gAppPath & "\Immagini\Stampa32.png")
+            pbStampanteV.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "Stampa32.png"))
+            pbStampanteO.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "Stampa32.png"))
         Else
-            pbStampanteV.Image = New Bitmap(gAppPath & "\Immagini\Stampa16.png")
-            pbStampanteO.Image = New Bitmap(gAppPath & "\Immagini\Stampa16.png")
+            pbStampanteV.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "Stampa16.png"))
+            pbStampanteO.Image = New Bitmap(IO.Path.Combine(gAppPath, "Immagini", "Stampa16.png"))
         End If
         lbStampanteAttivaV.Text = gBTPrinterAttiva
         ' Shows whichever printer CambiaStampante last selected.
