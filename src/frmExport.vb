@@ -820,10 +820,12 @@ Partial Public Class frmExport
                                 ' of the first in the totals calculation. The first percentage is
                                 ' still written below as AliquotaRitenuta.
                                 If gSconto1aValore = 1 Then
-                                    Calcola_TotaliRiga(TipoArticolo, rigaRdr.GetString(5), bEsenteIVA, ValoreLordoRiga, dScontoRiga_Valore, ScontoRiga_Perc4, ScontoRiga_Perc2, ScontoRiga_Perc3, TipoValorizzazione, 0D, 0D, 0D, ImponibileUFFRiga, IVAUFFRiga, TotaleUFFRiga)
+                                    Calcola_TotaliRiga(TipoArticolo, rigaRdr.GetString(5), bEsenteIVA, ValoreLordoRiga, dScontoRiga_Valore, ScontoRiga_Perc4, ScontoRiga_Perc2, ScontoRiga_Perc3, TipoValorizzazione, 0D, ImponibileUFFRiga, IVAUFFRiga, 0D, 0D, 0D)
                                 Else
-                                    Calcola_TotaliRiga(TipoArticolo, rigaRdr.GetString(5), bEsenteIVA, ValoreLordoRiga, dScontoRiga_Valore, ScontoRiga_Perc1, ScontoRiga_Perc2, ScontoRiga_Perc3, TipoValorizzazione, 0D, 0D, 0D, ImponibileUFFRiga, IVAUFFRiga, TotaleUFFRiga)
+                                    Calcola_TotaliRiga(TipoArticolo, rigaRdr.GetString(5), bEsenteIVA, ValoreLordoRiga, dScontoRiga_Valore, ScontoRiga_Perc1, ScontoRiga_Perc2, ScontoRiga_Perc3, TipoValorizzazione, 0D, ImponibileUFFRiga, IVAUFFRiga, 0D, 0D, 0D)
                                 End If
+                                TotaleUFFRiga = Calcola_ImportoIvato(ImponibileUFFRiga, IVAUFFRiga, rigaRdr.GetDecimal(9), DocRig IsNot Nothing AndAlso DocRig.pGestioneIVA)
+                                IVAUFFRiga = TotaleUFFRiga - ImponibileUFFRiga
 
                                 'AliquotaRitenuta
                                 SelectDoc &= Format(ScontoRiga_Perc1 * 100, "00000")
