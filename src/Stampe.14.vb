@@ -408,8 +408,10 @@ Partial Module Stampe
 
             ' Connects to the serial-port service on the stored address, whether it was just
             ' chosen or kept from an earlier call.
-            serviceEndPoint = New BluetoothEndPoint(cApp.StampanteSelezionataIndirizzoBT, BluetoothService.SerialPort)
-            cliBT.Connect(serviceEndPoint)
+            If ris Then
+                serviceEndPoint = New BluetoothEndPoint(cApp.StampanteSelezionataIndirizzoBT, BluetoothService.SerialPort)
+                cliBT.Connect(serviceEndPoint)
+            End If
 
         Catch ex As Exception
             ' Any failure, including a failure to connect, shows a message and returns False.

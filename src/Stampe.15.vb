@@ -1,4 +1,8 @@
 Imports System.Data.SqlServerCe
+Imports System.IO
+Imports System.IO.Ports
+Imports System.Threading
+Imports InTheHand.Net.Sockets
 
 Partial Module Stampe
 
@@ -59,6 +63,70 @@ Partial Module Stampe
             Return ChkNull(Cmd.ExecuteScalar, 0D)
         Finally
             Cmd.Dispose()
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Sends the print file to the printer. With a port in [Stampa] PortaCom the file goes out on
+    ''' that serial port, with its speed, parity, data and stop bits, and a pause of gUsaRitardo ms
+    ''' after each line when that is set; without a port it goes to the Bluetooth printer.
+    ''' Documento is True for a document of the round, False for an end-of-day summary. True only
+    ''' when the whole file was sent: only then does the caller mark it printed. A summary that
+    ''' could not be built passes Nothing and gets False.
+    ''' </summary>
+    Private Function InviaSuSERIALE(ByVal FileStampa As String, ByVal Documento As Boolean) As Boolean
+        Dim Porta As String = gPortaCom.TrimEnd(":"c).Trim
+
+        If FileStampa Is Nothing Then Return False
+        If Porta = "" Then Return InviaSuBluetooth(FileStampa, Documento)
+
+        Try
+            Using Seriale As New SerialPort(Porta, CInt(gPortaComBaud), CType(gPortaComParity, Parity), gPortaComByteSize, CType(gPortaComStopBit, StopBits))
+                Seriale.ReceivedBytesThreshold = gPortaComRThreshold
+                Seriale.Encoding = System.Text.Encoding.UTF8
+                Seriale.Open()
+                For Each Riga As String In File.ReadAllLines(FileStampa)
+                    Seriale.Write(Riga & vbCrLf)
+                    If gUsaRitardo > 0 Then Thread.Sleep(gUsaRitardo)
+                Next
+            End Using
+            Return True
+        Catch ex As Exception
+            MessageBox.Show("Errore di stampa sulla porta " & Porta & ": " & ex.Message, "STAMPA", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Sends the print file to the active Bluetooth printer, chosen and connected by
+    ''' CollegaBluetooth with the PIN gPinStampante. Unless the user switches printers from the
+    ''' menu (CambiaStampante), documents go to the GV printer and summaries to the FG one (the GV
+    ''' one when no FG is set); a change drops the printer chosen before, as the menu does. With no
+    ''' printer reached the error is shown and False returned.
+    ''' </summary>
+    Private Function InviaSuBluetooth(ByVal FileStampa As String, ByVal Documento As Boolean) As Boolean
+        Dim cliBT As New BluetoothClient
+        Dim Stampante As String
+        Dim Dati() As Byte
+
+        If Not gCambiaStampante Then
+            Stampante = If(Documento OrElse gBTPrinterFG = "", gBTPrinterGV, gBTPrinterFG)
+            If Stampante <> gBTPrinterAttiva Then
+                gBTPrinterAttiva = Stampante
+                cApp.StampanteSelezionata = -1
+            End If
+        End If
+
+        Try
+            Dati = File.ReadAllBytes(FileStampa)
+            If Not CollegaBluetooth(cliBT, gPinStampante) Then Return False
+            cliBT.GetStream.Write(Dati, 0, Dati.Length)
+            Return True
+        Catch ex As Exception
+            MessageBox.Show("Errore nella stampa BLUETOOTH: " & ex.Message, "Gestione Bluetooth")
+            Return False
+        Finally
+            cliBT.Close()
         End Try
     End Function
 
