@@ -255,9 +255,10 @@ Partial Module Stampe
                     stRecord = sWrite(ChkNull(ds.Tables("RiepilogoNDOCAnnullati").Rows(i)("NDOC"), CDec(0)), "N", 4, "####")
                     tempstring = tempstring.Replace("&TOTD", stRecord)
 
-                    ' There is no quantity query for cancelled documents, so the column is
-                    ' blanked.
+                    ' There is no quantity or amount query for cancelled documents, so both
+                    ' columns are blanked.
                     tempstring = tempstring.Replace("&TOTQTA", " ")
+                    tempstring = tempstring.Replace("&TOTIMP", " ")
 
                     tempstring = tempstring.Trim & " " & vbCrLf
 
@@ -278,6 +279,7 @@ Partial Module Stampe
                 tempstring = tempstring.Replace("&TIPO", stRecord)
 
                 tempstring = tempstring.Replace("&TOTQTA", " ")
+                tempstring = tempstring.Replace("&TOTIMP", " ")
 
                 tempstring = tempstring.Trim & " " & vbCrLf
 

@@ -482,10 +482,11 @@ Partial Module Stampe
 
                 Riga = Trim(pLayoutCORPO)
 
-                ' The notice goes into &FSRI, and the listed address and message codes are
-                ' replaced with empty text.
+                ' The notice goes where the customer's name goes, and the code, address and
+                ' message codes are replaced with empty text.
                 Campo = sWrite("*** NESSUN MESSAGGIO CLIENTI ***", "A", 35)
-                Riga = Riga.Replace("&FSRI", Campo)
+                Riga = Riga.Replace("&FRS1", Campo)
+                Riga = Riga.Replace("&CODI", "")
                 Riga = Riga.Replace("&RSO1", "")
                 Riga = Riga.Replace("&FIND", "")
                 Riga = Riga.Replace("&FCAP", "")
@@ -501,6 +502,7 @@ Partial Module Stampe
                 pCorpo = pCorpo & Riga
 
             End If
+            pPiede = pLayoutPIEDE
             ' ***************************************************************
 
         Catch ex As Exception
