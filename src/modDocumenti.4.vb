@@ -61,7 +61,7 @@ Partial Module modDocumenti
                                       If(Monte Or Sospeso = -1, "", " AND Sospeso = @Sospeso") &
                                       " ORDER BY DataDocumento, Sospeso", gConn)
             DA.SelectCommand.Parameters.AddWithValue("@Cliente", Cliente)
-            DA.SelectCommand.Parameters.AddWithValue("@Sospeso", Sospeso)
+            If Not (Monte Or Sospeso = -1) Then DA.SelectCommand.Parameters.AddWithValue("@Sospeso", Sospeso)
             DA.Fill(DS, "Sospesi")
             DA.Dispose()
 

@@ -150,9 +150,16 @@ Public Class IncassiTests
         Main.EseguiSQL("INSERT INTO Incassi (Incasso, Annullato, Cliente, Importo, InHost) VALUES (2, 0, 7, 20, 0)")
         Dim Totale As String = Nothing
         Using d As New Dialoghi()
+            ' The form fills its fields in Load after letting events run: read them once there.
             d.Quando(Of frmAssegni)(Sub(f)
-                                        Totale = f.cTotIncasso.Text
-                                        f.Close()
+                                        Dim t As New Timer With {.Interval = 30}
+                                        AddHandler t.Tick, Sub()
+                                                               If f.cTotIncasso.Text = "" Then Return
+                                                               t.Dispose()
+                                                               Totale = f.cTotIncasso.Text
+                                                               f.Close()
+                                                           End Sub
+                                        t.Start()
                                     End Sub)
             modDocumenti.Assegni(7, "ROSSI", True)
         End Using
