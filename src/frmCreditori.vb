@@ -692,7 +692,6 @@ Public Class frmCreditori
         Dim XRagioneSocialeCliente As String
         Dim Rc As Boolean
 
-        LantaviaPulsantiera1.Disabilita()
         If pDs.Count <= 0 Then
             Exit Sub
         End If
@@ -700,6 +699,7 @@ Public Class frmCreditori
         If dgSospesiTot.CurrentRowIndex < 0 Then
             Exit Sub
         End If
+        LantaviaPulsantiera1.Disabilita()
 
         Dim idx As Int16
         idx = dgSospesiTot.CurrentRowIndex
@@ -710,6 +710,7 @@ Public Class frmCreditori
             If Not CTRLCodiceScelto(cRicerca.Text, _
                                     dgSospesiTot.Item(idx, 0), dgSospesiTot.Item(idx, 1), _
                                     "Cliente", gCodCliLen > 0) Then
+                LantaviaPulsantiera1.Abilita()
                 Exit Sub
             End If
         End If
