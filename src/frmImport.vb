@@ -202,9 +202,9 @@ Public Class frmImport
         fnCnf = "DorvaLin.INI"
 
         pfImp = Path.Combine(gImportPath, fnImp)
-        pfCnf = Path.Combine(gROMPath, fnCnf)
+        pfCnf = gFileIni
 
-        ' An agent-specific DorvaLin.INI overwrites the one in gROMPath.
+        ' An agent-specific DorvaLin.INI overwrites the INI the program reads.
         If File.Exists(pfImp) = True Then
             File.Copy(pfImp, pfCnf, True)
             File.Delete(pfImp)
@@ -224,7 +224,7 @@ Public Class frmImport
             pfImp = f
             fImp = Path.GetFileName(pfImp)
             fCnf = Path.GetFileName(fImp.Replace(EstImp, EstCnf))
-            pfCnf = Path.Combine(gROMPath, fCnf)
+            pfCnf = Path.Combine(gPath, fCnf)
             File.Copy(pfImp, pfCnf, True)
             File.Delete(pfImp)
 
@@ -284,9 +284,9 @@ Public Class frmImport
             pfImp = f
             fImp = Path.GetFileName(pfImp)
             fCnf = Path.GetFileName(fImp.Replace(EstImp, EstCnf))
-            ' The immagini folder under gAppPath must already exist, because File.Copy does not
+            ' The Immagini folder under gAppPath must already exist, because File.Copy does not
             ' create it.
-            pfCnf = Path.Combine(gAppPath, "immagini\" + fCnf)
+            pfCnf = Path.Combine(gAppPath, "Immagini\" + fCnf)
             File.Copy(pfImp, pfCnf, True)
             File.Delete(pfImp)
 
@@ -548,10 +548,10 @@ Public Class frmImport
         'e infine, dopo aver terminato l'import copia il file sdf su DatabaseFile
 
         Dim StorageCardPath As String
-        ' The import runs on a copy kept in a temp folder on the storage card. gDatabaseFile is
-        ' replaced only after every section has finished, so an import that stops midway leaves
-        ' the live database as it was.
-        StorageCardPath = StorageCard("\Storage Card") + "\temp"
+        ' The import runs on a copy kept in a temp folder of the data folder (the storage card when
+        ' there is one). gDatabaseFile is replaced only after every section has finished, so an
+        ' import that stops midway leaves the live database as it was.
+        StorageCardPath = Path.Combine(gPath, "temp")
 
         If Not Directory.Exists(StorageCardPath) Then Directory.CreateDirectory(StorageCardPath)
         DBFile = Path.Combine(StorageCardPath, gAppName + ".sdf")       'cancella il file su storage card
@@ -2902,9 +2902,8 @@ Public Class frmImport
                     ' on.
                     Try
 
-                        ' This reader uses the StreamReader default encoding, not the Windows-1252
-                        ' used for the files read in Elabora.
-                        Using TR As New System.IO.StreamReader(FileRecord)
+                        ' Windows-1252, like the files read in Elabora.
+                        Using TR As New System.IO.StreamReader(FileRecord, System.Text.Encoding.GetEncoding(1252))
 
                             If Not TR.EndOfStream Then
 
