@@ -2761,6 +2761,8 @@ Public Class frmImport
         Aggiorna_Flags(AggiornaFlags.Inizio_Giorno, False, "", 0, Nothing)
         Aggiorna_Flags(AggiornaFlags.Eseguita_TX, False, "", 0, Nothing)
         GetDatiAgente()
+        ' The numbers the device issued, saved in PANUM before the database was recreated, carry on.
+        Ripristina_Numeratori()
 
         ' PrezzoMancante is set when an article has a loaded quantity above zero but a base price
         ' of zero. The warning appears only after the database swap.
