@@ -26,9 +26,9 @@ Public Class frmTrasfer
         pTipo = fTipo
         pEsito = False
         pFileNameEXPORT = fName
-        ' ToUpper applies only to the ".xip" literal, so gCodAgente keeps its case. Every match
-        ' against this name upper-cases both sides.
-        pFileNameIMPORT = "PA" & gCodAgente & ".xip".ToUpper
+        ' The same name as the import at start (frmSplash). Every match against this name
+        ' upper-cases both sides.
+        pFileNameIMPORT = "PA" & gCodAgente & ".xip"
         If pTipo = gTipoCOM.TRASMISSIONE_RIORDINO Then
             pFPath = fPath
             pFName = fName
@@ -197,6 +197,7 @@ Public Class frmTrasfer
         ElseIf pTXRX.TipoConnessione = gConnType.RADIO_FTP Or pTXRX.TipoConnessione = gConnType.RADIO_NetShare Then
             pEsito = Load_DriverRETE(frmTrasfer.TipoRETE.RADIO)
             If pEsito Then pEsito = RADIOConnect()
+            If pEsito Then RADIO_Connected()
         ElseIf pTXRX.TipoConnessione = gConnType.ActiveSync Then
             pEsito = True
             View_Status("Collegamento ActiveSync")
@@ -859,6 +860,7 @@ Public Class frmTrasfer
                 Dim fsFiles As String() = Directory.GetFiles(DirToCopy)
                 For Each fPFName As String In fsFiles
                     If Path.GetFileName(fPFName).ToUpper = pFileNameIMPORT.ToUpper Then
+                        fromPfImport = fPFName
                         ' The share copy is deleted only after the local copy succeeded, so a
                         ' failed copy leaves the data on the share.
                         System.IO.File.Copy(fromPfImport, toPfImport, True)
