@@ -198,6 +198,10 @@ Public Class frmDocumentiRighe
   ''' disabled while loading, and a new document opens the article search straight away.
   ''' </summary>
   Friend Sub LoadMe()
+    ' Mono's DataGrid takes a current row only once it has its window, inside the form's, and
+    ' this runs before the form is shown.
+    Dim hForm As IntPtr = Handle
+    Dim hGriglia As IntPtr = dgDocumentiRighe.Handle
 
     If cApp.GetCorrDPI(Me) = 2 Then
       XdimColonne = 2

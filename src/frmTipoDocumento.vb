@@ -145,6 +145,10 @@ Public Class frmTipoDocumento
     ''' RagCliente must be set first, since Replace is called on it.
     ''' </summary>
     Friend Function LoadMe() As Boolean
+        ' Mono's DataGrid takes a current row only once it has its window, inside the form's, and
+        ' this runs before the form is shown.
+        Dim hForm As IntPtr = Handle
+        Dim hGriglia As IntPtr = dgDocumenti.Handle
 
         Dim DGT As New DataGridTableStyle
         Me.Enabled = False
