@@ -155,10 +155,11 @@ Friend Class frmMSG
             End If
         End If
     End Sub
-    Private Sub frmMSG_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmMSG_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.VisibleChanged
         cApp.InfoTastiera(LantaviaTitolo1)
         ' StartSTAMPA is cleared before the timer starts, so later activations (for example, after
-        ' a MessageBox closes) do not start printing again.
+        ' a MessageBox closes) do not start printing again. Showing the form starts it too, as
+        ' without a window manager (Xvfb) no form is ever activated.
         If pTipo = TipoMSG.Stampa And StartSTAMPA Then
             StartSTAMPA = False
             ' Printing starts from the timer 300 ms after activation, not inside the Activated
