@@ -121,6 +121,10 @@ Public Class frmClienti
         cRicerca.Focus()
     End Sub
     Friend Sub LoadMe()
+        ' Mono's DataGrid takes a current row only once it has its window, inside the form's, and
+        ' this runs before the form is shown.
+        Dim hForm As IntPtr = Handle
+        Dim hGriglia As IntPtr = dgClienti.Handle
         ' cApp(Me) is also passed to the button bar as its DPI correction. A value of 2 doubles
         ' the fixed pixel margins used for the column widths.
         If cApp(Me) = 2 Then
