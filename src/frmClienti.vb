@@ -318,10 +318,16 @@ Public Class frmClienti
                 ElseIf cRicerca.TextLength > gCodCliLen Then
                     cRicerca.Text = cRicerca.Text.Substring(1)
                 End If
+                ' A text set by code leaves the caret at its start: the next digit goes after the
+                ' last one.
+                cRicerca.SelectionStart = cRicerca.TextLength
             End If
         End If
         If gRicercaProgressiva AndAlso Not pDisattivaRicerca Then
             BindList()
+            ' Mono's DataGrid takes the focus into its cell when the current row is set: typing
+            ' goes on in the box.
+            cRicerca.Focus()
         End If
     End Sub
 
