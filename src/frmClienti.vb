@@ -121,6 +121,10 @@ Public Class frmClienti
         cRicerca.Focus()
     End Sub
     Friend Sub LoadMe()
+        ' Mono's DataGrid takes a current row only once it has its window, inside the form's, and
+        ' this runs before the form is shown.
+        Dim hForm As IntPtr = Handle
+        Dim hGriglia As IntPtr = dgClienti.Handle
         ' cApp(Me) is also passed to the button bar as its DPI correction. A value of 2 doubles
         ' the fixed pixel margins used for the column widths.
         If cApp(Me) = 2 Then
@@ -314,10 +318,16 @@ Public Class frmClienti
                 ElseIf cRicerca.TextLength > gCodCliLen Then
                     cRicerca.Text = cRicerca.Text.Substring(1)
                 End If
+                ' A text set by code leaves the caret at its start: the next digit goes after the
+                ' last one.
+                cRicerca.SelectionStart = cRicerca.TextLength
             End If
         End If
         If gRicercaProgressiva AndAlso Not pDisattivaRicerca Then
             BindList()
+            ' Mono's DataGrid takes the focus into its cell when the current row is set: typing
+            ' goes on in the box.
+            cRicerca.Focus()
         End If
     End Sub
 
