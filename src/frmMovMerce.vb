@@ -107,6 +107,10 @@ Public Class frmMovMerce
     ''' Rebuilds the screen each time it is shown. The form stays disabled until the end.
     ''' </summary>
     Friend Sub LoadMe()
+        ' Mono's DataGrid takes a current row only once it has its window, inside the form's, and
+        ' this runs before the form is shown.
+        Dim hForm As IntPtr = Handle
+        Dim hGriglie() As IntPtr = {dgDocMM.Handle, dgCMM.Handle, dgAgenti.Handle}
         Me.Enabled = False
         pProcessKey = False
         pInLoad = True
