@@ -192,7 +192,7 @@ Partial Public Class frmQtaArticolo
             End If
 
             'Scorro eventuali righe inserite in precedenza ed in caso contrario sottraggo la qta dalla giacenza
-            If pClDocumento IsNot Nothing AndAlso pClDocumento.pGestioneGiacenze And Not pClDocumento.pDocMagazzino Then
+            If pClDocumento IsNot Nothing AndAlso pClDocumento.pGestioneGiacenze AndAlso Not pClDocumento.pDocMagazzino Then
                 Dim DViewRigheP As New DataView(Main.gDS.Tables("DocumentiRighe"))
                 DViewRigheP.RowFilter = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & pArticolo & " AND tiporiga<>'A'" & " AND DocumentoRiga <> " & pDocumentoRiga
                 pQtaTotale = 0
