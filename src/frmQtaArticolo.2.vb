@@ -221,7 +221,7 @@ Partial Public Class frmQtaArticolo
         Me.lDisp.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Regular)
         Me.lDisp.Location = New System.Drawing.Point(58, 152)
         Me.lDisp.Name = "lDisp"
-        Me.lDisp.Size = New System.Drawing.Size(69, 16)
+        Me.lDisp.Size = New System.Drawing.Size(69, 18)
         Me.lDisp.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
         'lPercSc1
