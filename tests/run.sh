@@ -2,7 +2,7 @@
 # Installs what is missing (Mono, Xvfb, gcc, the FTP server), builds Dorvalin with its
 # stand-ins and tests, runs the tests under Mono on Xvfb, and ends with "N passed, N failed".
 cd "$(dirname "$0")/.." || exit 1
-PKGS="mono-runtime mono-devel libmono-system-windows-forms4.0-cil libmono-system-data4.0-cil libmono-sqlite4.0-cil libmono-system-xml-linq4.0-cil libmono-system-io-compression-filesystem4.0-cil xvfb xauth gcc python3-pyftpdlib"
+PKGS="mono-runtime mono-devel libmono-system-windows-forms4.0-cil libmono-system-data4.0-cil libmono-sqlite4.0-cil libmono-system-xml-linq4.0-cil libmono-system-io-compression-filesystem4.0-cil xvfb xauth gcc python3-pyftpdlib matchbox-window-manager"
 missing=""
 for p in $PKGS; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then
