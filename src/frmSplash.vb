@@ -30,6 +30,8 @@ Public Class frmSplash
         ' The menu opens even when the import returns False.
         modForms.formMENU_New(Me)
         modForms.formMENU.ShowDialog()
+        ' Mono does not close a disabled form: enabled again, the splash closes and ends the run.
+        Me.Enabled = True
         Close()
       Else
         Me.Enabled = True
