@@ -323,7 +323,8 @@ Public Class ShellTests
 
     ''' <summary>
     ''' J11: Uscita, the administrator password, No to leaving and Yes to the settings open them;
-    ''' Ok writes what was changed to the INI, and the plate to the agent's row.
+    ''' Ok writes what was changed (the timeout through its own small panel) to the INI, and the
+    ''' plate to the agent's row.
     ''' </summary>
     <Fact>
     Public Sub J11_ISettaggiScrivonoLIniELaTarga()
@@ -338,6 +339,10 @@ Public Class ShellTests
                                              s.cTargaAutomezzo.Text = "AB123CD"
                                              s.chkGestMag.Checked = False
                                              s.cCopie.Text = "2"
+                                             s.TabCtrlSETUP.SelectedTab = s.TabTXRX
+                                             s.btnTimeout.PerformClick()
+                                             s.txtUP1.Text = "45"
+                                             s.btnOk.PerformClick()
                                              s.cmdSI.PerformClick()
                                          End Sub, Amministratore)
                 ApriMenu(d, AddressOf Esci)
@@ -345,7 +350,7 @@ Public Class ShellTests
             End Using
             Assert.Equal("AB123CD", Convert.ToString(PacchettoSede.Valore("SELECT TargaCamion FROM Agenti")).Trim)
             Main.LeggiParametriFileINI()
-            Assert.Equal({"MARIO", "4321", "False", "2"}, {Main.gUtente, Main.gPassword, Main.gGestioneMagazzino.ToString, Main.gNumeroCopie.ToString})
+            Assert.Equal({"MARIO", "4321", "False", "2", "45"}, {Main.gUtente, Main.gPassword, Main.gGestioneMagazzino.ToString, Main.gNumeroCopie.ToString, Main.gConnessioneTimeOut.ToString})
         Finally
             File.WriteAllText(Main.gFileIni, Ini)
             Main.LeggiParametriFileINI()
