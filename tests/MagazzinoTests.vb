@@ -53,6 +53,8 @@ Public Class MagazzinoTests
                 Pulsanti(v - 1).PerformClick()
             Next
         Finally
+            ' Its refresh timer is no component of the menu: stopped, it ticks on no disposed menu.
+            f.TimerRefresh.Enabled = False
             f.Dispose()
         End Try
     End Sub
