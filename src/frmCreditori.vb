@@ -69,6 +69,10 @@ Public Class frmCreditori
     End Sub
 
     Friend Sub LoadMe()
+        ' Mono's DataGrid takes a current row only once it has its window, inside the form's, and
+        ' this runs before the form is shown.
+        Dim hForm As IntPtr = Handle
+        Dim hGriglia As IntPtr = dgSospesiTot.Handle
         Me.Enabled = False
 
         pProcessKey = False
