@@ -118,9 +118,12 @@ Public Class frmNotaSpese
         cmdSql = New SqlCeCommand(sql, gConn)
         dr = cmdSql.ExecuteReader()
 
+        ' Uses current-culture separators. For example, 1234.5 shows as 1.234,50 under a
+        ' comma-decimal culture with dot grouping.
+        txtTotIncasso.Text = Format(TotIncasso, "#,##0.00")
+
         ' With no stored row, the labels keep the standard descriptions, the amounts keep their
-        ' "0,00" defaults, txtTotIncasso is not filled from TotIncasso, and giaPresente stays
-        ' False, so confirming will insert.
+        ' "0,00" defaults, and giaPresente stays False, so confirming will insert.
         If dr.Read Then
             lbVoce1.Text = ChkNull(dr("DesVoce1"), gDesVoce1)
             lbVoce2.Text = ChkNull(dr("DesVoce2"), gDesVoce2)
@@ -136,9 +139,6 @@ Public Class frmNotaSpese
             txtVoce5.Text = ChkNull(dr("Voce5"), "0,00")
             txtVoce6.Text = ChkNull(dr("Voce6"), "0,00")
 
-            ' Uses current-culture separators. For example, 1234.5 shows as 1.234,50 under a
-            ' comma-decimal culture with dot grouping.
-            txtTotIncasso.Text = Format(TotIncasso, "#,##0.00")
             ' totSpese is never assigned in this class, so a null TotSpese shows as 0,00.
             txtTotSpese.Text = ChkNull(dr("TotSpese"), Format(totSpese, "#,##0.00"))
 
