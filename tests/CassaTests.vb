@@ -34,6 +34,8 @@ Public Class CassaTests
                                                    Slot(v - 1).PerformClick()
                                                Next
                                                f.Dispose()
+                                               ' Its device panel's timer is not one of its components.
+                                               f.TimerRefresh.Enabled = False
                                            End Sub))
         ' Disposed, the menu asks the administrator password to leave the program: not given.
         d.Quando(Of frmSetup)(Sub(f) f.Close())
