@@ -37,6 +37,10 @@ Public Class frmCausaliMancataVisita
 
     End Sub
     Friend Sub LoadMe()
+        ' Mono's DataGrid takes a current row only once it has its window, inside the form's, and
+        ' this runs before the form is shown.
+        Dim hForm As IntPtr = Handle
+        Dim hGriglia As IntPtr = dgCausaliMancataVisita.Handle
 
         If cApp.Item(Me) = 2 Then
             XdimColonna = 2

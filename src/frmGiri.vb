@@ -81,6 +81,10 @@ Public Class frmGiri
 
         Dim pSql As String
         Dim pOrd As String
+        ' Mono's DataGrid takes a current row only once it has its window, inside the form's, and
+        ' this runs before the form is shown.
+        Dim hForm As IntPtr = Handle
+        Dim hGriglia As IntPtr = dgGiri.Handle
 
         ' Input stays blocked until the grid is bound and a row is selected; it is enabled again
         ' at the end of LoadMe.

@@ -193,6 +193,10 @@ Public Class frmRicArticoli
     ''' the styles.
     ''' </summary>
     Friend Sub LoadMe()
+        ' Mono's DataGrid takes a current row only once it has its window, inside the form's, and
+        ' this runs before the form is shown.
+        Dim hForm As IntPtr = Handle
+        Dim hGriglia As IntPtr = dgArticoli.Handle
         ' Disabled for the whole load so taps cannot reach the grid; enabled again at the end.
         Me.Enabled = False
 

@@ -90,6 +90,10 @@ Public Class frmSospesi
     End Sub
 
     Friend Sub LoadMe()
+        ' Mono's DataGrid takes a current row only once it has its window, inside the form's, and
+        ' this runs before the form is shown.
+        Dim hForm As IntPtr = Handle
+        Dim hGriglia As IntPtr = dgSospesi.Handle
         ' The form stays disabled until data and grid are ready. pInChiusura and pInIncasso are
         ' reset here for each load.
         Me.Enabled = False
