@@ -196,7 +196,7 @@ Public Class frmCausaliMancataVisita
                 XCliente = Convert.ToInt32(.Item("Cliente"))
                 ' The grid is bound to this DefaultView, so the grid row index addresses the same
                 ' row in the view. SelezionaRiga(0) sets it to 0 whenever the view has rows.
-                XCausale = Convert.ToInt32(gDS.Tables("CausaliMancataVisita").DefaultView(dgCausaliMancataVisita.CurrentRowIndex).Item("Codice"))
+                XCausale = Convert.ToInt32(gDS.Tables("CausaliMancataVisita").DefaultView(dgCausaliMancataVisita.CurrentRowIndex).Item("CausaleMancataVisita"))
                 Descrizione = Convert.ToString(gDS.Tables("CausaliMancataVisita").DefaultView(dgCausaliMancataVisita.CurrentRowIndex).Item("Descrizione"))
                 ' The giro row is changed only after this call returns. If it throws, pGiro keeps
                 ' its old values and the form stays open.
