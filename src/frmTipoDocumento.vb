@@ -562,7 +562,8 @@ Public Class frmTipoDocumento
         dgDocumenti.DataSource = vds
         pAltraForm = False
         Application.DoEvents()
-        If dgDocumenti.VisibleRowCount > 0 Then
+        ' The view, not the grid: Mono's DataGrid counts its new-row line among the visible rows.
+        If vds.Count > 0 Then
             Dim dv_DocTest2 As DataView = New DataView(gDS.Tables("DocumentiTeste"))
             ' devo aggiornare lo sort perchè cambia la posizione del documento !!!
             dv_DocTest2.Sort = "DocumentoTesta ASC"
