@@ -333,6 +333,9 @@ Public Class frmMenu
                 End If
 
                 If MessageBox.Show(msg, "INVIA RIORDINO", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
+                    ' The reorder sends its documents only: PreparaQuery_Export builds no query of
+                    ' collections for it.
+                    gInviaSoloDocumenti = 1
                     formImportExport_ShowDialog(bInviaSoloDocumenti, bInviaSoloNonTrasmessi, True, False)
                 End If
             End If
