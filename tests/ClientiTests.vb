@@ -41,12 +41,18 @@ Public Class ClientiTests
     ''' from the form's own loop (so the dialogs it opens are answered), then leaves it with Esci.
     ''' </summary>
     Private Shared Sub Clienti(ByVal d As Dialoghi, ByVal Azione As Action(Of frmClienti))
+        Dim Errore As Exception = Nothing
         d.Quando(Of frmClienti)(Sub(f) f.BeginInvoke(New MethodInvoker(
             Sub()
-                Azione(f)
+                Try
+                    Azione(f)
+                Catch ex As Exception
+                    Errore = ex
+                End Try
                 f.LantaviaPulsantiera1.btnUno.PerformClick()
             End Sub)))
         modForms.formClienti_ShowDialog()
+        If Errore IsNot Nothing Then Throw Errore
     End Sub
 
     ''' <summary>Types Testo in the search box and presses Cerca: the search runs half a second later.</summary>
@@ -59,8 +65,9 @@ Public Class ClientiTests
         End While
     End Sub
 
-    ''' <summary>Types each character where the focus is, as the keyboard does.</summary>
-    Private Shared Sub Digita(ByVal f As Form, ByVal Testo As String)
+    ''' <summary>Types each character where the focus is, as the keyboard does (a tap on the search box first, when no control has it).</summary>
+    Private Shared Sub Digita(ByVal f As frmClienti, ByVal Testo As String)
+        If Focalizzato(f) Is Nothing Then f.cRicerca.Focus()
         For Each c As Char In Testo
             Dim Fuoco As Control = Focalizzato(f)
             Assert.NotNull(Fuoco)

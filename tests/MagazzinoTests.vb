@@ -53,9 +53,9 @@ Public Class MagazzinoTests
                 Pulsanti(v - 1).PerformClick()
             Next
         Finally
-            ' Its refresh timer is no component of the menu: stopped, it ticks on no disposed menu.
-            f.TimerRefresh.Enabled = False
             f.Dispose()
+            ' The refresh timer is no component of the menu, and its closing turns it on again.
+            f.TimerRefresh.Enabled = False
         End Try
     End Sub
 

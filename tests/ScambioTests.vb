@@ -64,9 +64,9 @@ Public Class ScambioTests
         f.btnVoce4.PerformClick()
         Dim Voci As Button() = {f.btnVoce1, f.btnVoce2, f.btnVoce3, f.btnVoce4}
         Voci(Voce - 1).PerformClick()
-        ' As the menu's exit does: its refresh timer stopped, then the menu disposed.
-        f.TimerRefresh.Enabled = False
         f.Dispose()
+        ' The refresh timer is no component of the menu, and its closing turns it on again.
+        f.TimerRefresh.Enabled = False
     End Sub
 
     ''' <summary>

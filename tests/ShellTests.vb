@@ -32,6 +32,10 @@ Public Class ShellTests
                                      Application.ExitThread()
                                  End Sub
         Environment.SetEnvironmentVariable("TMPDIR", Blocco)
+        ' No head-office package waits (left by an earlier test, the login would import it and warm-boot).
+        For Each f As String In Directory.GetFiles(Main.gImportPath)
+            File.Delete(f)
+        Next
         ' The splash Ricrea_DATABASE showed for Ambiente is loaded already: Main starts a new one.
         Global.Dorvalin.My.MyProject.Forms.frmSplash = Nothing
         Try
