@@ -27,6 +27,7 @@ Public Class VenditeTests
         Main.gTipoStampa = Main.gSTAMPANTE.Custom_SPrint
         Main.gPortaCom = ":"
         Main.gCambiaStampante = False
+        Main.gStampaSaldoCliente = 2
         Main.gBTPrinterGV = "AUTO"
         Main.gBTPrinterAttiva = "AUTO"
         Main.cApp.StampanteSelezionata = -1
