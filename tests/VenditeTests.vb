@@ -43,11 +43,11 @@ Public Class VenditeTests
         End Get
     End Property
 
-    ''' <summary>Runs a button of a screen once its Load has enabled it, as a tap does.</summary>
+    ''' <summary>Runs a button of a screen once its Load has enabled it and no screen it opened is over it, as a tap does.</summary>
     Private Shared Sub Premi(ByVal f As Form, ByVal Azione As Action)
         Dim Attesa As New Timer With {.Interval = 30, .Enabled = True}
         AddHandler Attesa.Tick, Sub()
-                                    If Not f.Enabled Then Return
+                                    If Not f.Enabled OrElse Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal) IsNot f Then Return
                                     Attesa.Dispose()
                                     Azione()
                                 End Sub
