@@ -15,8 +15,7 @@ Public Module Ambiente
                 GetType(Main).GetMethod("AttivazioneAmbiente", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
                 Avviato = True
             End If
-            ' The last menu's refresh timer, no component of it, would tick on it disposed.
-            If modForms.formMENU IsNot Nothing Then modForms.formMENU.TimerRefresh.Enabled = False
+            Dialoghi.FermaMenu()
             Main.Cancella_DATABASE()
             Assert.True(Main.Ricrea_DATABASE(), String.Join(" | ", d.Messaggi))
             Main.OpenDBConnection()

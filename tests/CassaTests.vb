@@ -41,12 +41,17 @@ Public Class CassaTests
         d.Quando(Of frmSetup)(Sub(f) f.Close())
         modForms.formMENU_New(New frmSplash)
         modForms.formMENU.ShowDialog()
+        ' The end of its modal loop closes it once more, and the closing turns the timer on again.
+        modForms.formMENU.TimerRefresh.Enabled = False
     End Sub
 
     ''' <summary>Runs Azione from the form's message loop once Condizione holds (its Load has filled it).</summary>
     Private Shared Sub Pronto(ByVal Condizione As Func(Of Boolean), ByVal Azione As Action)
+        ' A wait left over (its screen gone without the condition) ends, and acts on no later test.
+        Dim Fine As Date = Now.AddSeconds(10)
         Dim Attesa As New Timer With {.Interval = 30}
         AddHandler Attesa.Tick, Sub()
+                                    If Now > Fine Then Attesa.Dispose() : Return
                                     If Not Condizione() Then Return
                                     Attesa.Dispose()
                                     Azione()
@@ -173,7 +178,7 @@ Public Class CassaTests
             Assert.Equal({"RISTAMPARE il documento?"}, d.Messaggi)
         End Using
         Dim Carta As String = File.ReadAllText(Path.Combine(Stampanti, "AUTO.txt"))
-        Assert.Matches("(?m)^ESTR\.CONTO del 14/12/2026", Carta)
+        Assert.Matches("(?m)^ESTR\.CONTO del " & Today.ToString("dd/MM/yyyy"), Carta)
         Assert.Matches("(?m)^Alimentari Bianchi", Carta)
         Assert.Matches("(?m)^ +DEL 10/12/26 +43,20", Carta)
         Assert.Matches("(?m)^Totale da incassare +43,20", Carta)

@@ -91,8 +91,11 @@ Public Class ClientiTests
 
     ''' <summary>Runs Azione once Pronto holds, polling from the form's loop.</summary>
     Private Shared Sub Quando(ByVal Pronto As Func(Of Boolean), ByVal Azione As Action)
+        ' A wait left over (its screen gone without the condition) ends, and acts on no later test.
+        Dim Fine As Date = Now.AddSeconds(10)
         Dim t As New Timer With {.Interval = 30}
         AddHandler t.Tick, Sub()
+                               If Now > Fine Then t.Dispose() : Return
                                If Not Pronto() Then Return
                                t.Dispose()
                                Azione()

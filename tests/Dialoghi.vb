@@ -9,6 +9,8 @@ Public Class Dialoghi
     Implements IDisposable
 
     Public ReadOnly Messaggi As New List(Of String)
+    ''' <summary>The menus met: the refresh timer is no component of a menu and outlives it.</summary>
+    Private Shared ReadOnly Menu As New HashSet(Of frmMenu)
     Private ReadOnly Risposte As New Queue(Of DialogResult)
     Private ReadOnly Azioni As New Dictionary(Of Type, Action(Of Form))
     Private ReadOnly Visti As New HashSet(Of Form)
@@ -27,6 +29,7 @@ Public Class Dialoghi
 
     Private Sub Orologio_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Orologio.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+            If TypeOf f Is frmMenu Then Menu.Add(CType(f, frmMenu))
             If Visti.Contains(f) OrElse Not f.Visible Then Continue For
             If f.GetType.Name = "MessageBoxForm" Then
                 Visti.Add(f)
@@ -42,5 +45,14 @@ Public Class Dialoghi
     Public Sub Dispose() Implements IDisposable.Dispose
         Orologio.Stop()
         Orologio.Dispose()
+        FermaMenu()
+    End Sub
+
+    ''' <summary>Stops the refresh timer of every disposed menu met, which would tick on it.</summary>
+    Public Shared Sub FermaMenu()
+        If modForms.formMENU IsNot Nothing Then Menu.Add(modForms.formMENU)
+        For Each m As frmMenu In Menu
+            If m.IsDisposed Then m.TimerRefresh.Enabled = False
+        Next
     End Sub
 End Class

@@ -64,8 +64,11 @@ Public Class MagazzinoTests
     ''' still filling it (the menu's Start, the stock's DoEvents).
     ''' </summary>
     Private Shared Sub Pronto(ByVal Condizione As Func(Of Boolean), ByVal Azione As Action)
+        ' A wait left over (its screen gone without the condition) ends, and acts on no later test.
+        Dim Fine As Date = Now.AddSeconds(10)
         Dim Attesa As New Timer With {.Interval = 50}
         AddHandler Attesa.Tick, Sub()
+                                    If Now > Fine Then Attesa.Dispose() : Return
                                     If Not Condizione() Then Return
                                     Attesa.Dispose()
                                     Azione()

@@ -74,8 +74,11 @@ Public Class ShellTests
     ''' on answering the windows Azione opens.
     ''' </summary>
     Private Shared Sub Appena(ByVal Pronto As Func(Of Boolean), ByVal Azione As Action)
+        ' A wait left over (its screen gone without the condition) ends, and acts on no later test.
+        Dim Fine As Date = Now.AddSeconds(10)
         Dim Attesa As New Timer With {.Interval = 100}
         AddHandler Attesa.Tick, Sub()
+                                    If Now > Fine Then Attesa.Dispose() : Return
                                     If Not Pronto() Then Return
                                     Attesa.Dispose()
                                     Azione()

@@ -28,6 +28,9 @@ Public Class VenditeTests
         Main.gPortaCom = ":"
         Main.gCambiaStampante = False
         Main.gStampaSaldoCliente = 2
+        Main.gStampaIncassi = 1
+        Main.gTastoSceltaRapida = 115
+        Main.gGestioneFidoClienti = 0
         Main.gBTPrinterGV = "AUTO"
         Main.gBTPrinterAttiva = "AUTO"
         Main.cApp.StampanteSelezionata = -1
@@ -45,8 +48,11 @@ Public Class VenditeTests
 
     ''' <summary>Runs a button of a screen once its Load has enabled it and no screen it opened is over it, as a tap does.</summary>
     Private Shared Sub Premi(ByVal f As Form, ByVal Azione As Action)
+        ' A wait left over (its screen gone without the condition) ends, and acts on no later test.
+        Dim Fine As Date = Now.AddSeconds(10)
         Dim Attesa As New Timer With {.Interval = 30, .Enabled = True}
         AddHandler Attesa.Tick, Sub()
+                                    If Now > Fine Then Attesa.Dispose() : Return
                                     If Not f.Enabled OrElse Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal) IsNot f Then Return
                                     Attesa.Dispose()
                                     Azione()
@@ -124,7 +130,7 @@ Public Class VenditeTests
     ''' <summary>The document screen of a customer, as the customer list and the route open it.</summary>
     Private Shared Sub Documenti(ByVal Cliente As Integer)
         Dim r As DataRow = PacchettoSede.Riga("SELECT Codice, RagioneSociale1, TipoDocumento FROM Clienti, ClientiAltro WHERE Clienti.Cliente = ClientiAltro.Cliente AND Clienti.Cliente = " & Cliente)
-        modDocumenti.GestioneDocumenti(Cliente, CStr(r("Codice")), CStr(r("RagioneSociale1")), CStr(r("TipoDocumento")), "", Nothing)
+        modDocumenti.GestioneDocumenti(Cliente, CStr(r("Codice")), CStr(r("RagioneSociale1")), CStr(r("TipoDocumento")), "", New frmClienti)
     End Sub
 
     <Fact>
