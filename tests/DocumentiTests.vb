@@ -260,7 +260,7 @@ Public Class DocumentiTests
                                                Aperto = f.TipoDocumento & f.IsNewDoc & f.Cliente
                                                f.BeginInvoke(New MethodInvoker(AddressOf f.LantaviaPulsantiera1.btnUno.PerformClick))
                                            End Sub)
-            modDocumenti.GestioneDocumenti(5, "C5", "Bar Sport", "B", Nota, Nothing)
+            modDocumenti.GestioneDocumenti(5, "C5", "Bar Sport", "B", Nota, New frmClienti)
             Assert.Contains(d.Messaggi, Function(m) m.Contains("SENZA RIGHE"))
         End Using
         Assert.Equal("Consegna" & vbCrLf & "solo mattina", Testo)
@@ -277,7 +277,7 @@ Public Class DocumentiTests
                                               Elenco = CType(f.dgDocumenti.DataSource, DataView).Count
                                               f.BeginInvoke(New MethodInvoker(AddressOf f.LantaviaPulsantiera1.btnUno.PerformClick))
                                           End Sub)
-            modDocumenti.GestioneDocumenti(5, "C5", "Bar Sport", "B", Nota, Nothing)
+            modDocumenti.GestioneDocumenti(5, "C5", "Bar Sport", "B", Nota, New frmClienti)
         End Using
         Assert.Equal(1, Elenco)
     End Sub
