@@ -19,6 +19,8 @@ Public Module Ambiente
             Main.Cancella_DATABASE()
             Assert.True(Main.Ricrea_DATABASE(), String.Join(" | ", d.Messaggi))
             Main.OpenDBConnection()
+            ' No last document of an earlier test (saved on the clock's day) is left in the flags.
+            Main.Aggiorna_Flags(Main.AggiornaFlags.Azzera_DataUltimoDoc)
             Assert.Empty(d.Messaggi)
         End Using
     End Sub
