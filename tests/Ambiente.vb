@@ -24,4 +24,22 @@ Public Module Ambiente
             Assert.Empty(d.Messaggi)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Runs Azione once Pronto holds, as a person acts once the screen has loaded (a form's Load
+    ''' pumps messages before it has read its data), from a timer of its own so that Dialoghi goes
+    ''' on answering the windows Azione opens. A wait left over (its screen gone without the
+    ''' condition) ends after 10 s, and acts on no later test.
+    ''' </summary>
+    Public Sub Appena(ByVal Pronto As Func(Of Boolean), ByVal Azione As Action)
+        Dim Fine As Date = Now.AddSeconds(10)
+        Dim Attesa As New Timer With {.Interval = 30}
+        AddHandler Attesa.Tick, Sub()
+                                    If Now > Fine Then Attesa.Dispose() : Return
+                                    If Not Pronto() Then Return
+                                    Attesa.Dispose()
+                                    Azione()
+                                End Sub
+        Attesa.Start()
+    End Sub
 End Module

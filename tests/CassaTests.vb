@@ -27,7 +27,7 @@ Public Class CassaTests
     ''' one after the other (levels, then a command), and it is closed when the command returns.
     ''' </summary>
     Private Shared Sub Menu(ByVal d As Dialoghi, ByVal ParamArray Voci() As Integer)
-        d.Quando(Of frmMenu)(Sub(f) Pronto(Function() f.Enabled,
+        d.Quando(Of frmMenu)(Sub(f) Appena(Function() f.Enabled,
                                            Sub()
                                                Dim Slot As Button() = {f.btnVoce1, f.btnVoce2, f.btnVoce3, f.btnVoce4, f.btnVoce5}
                                                For Each v As Integer In Voci
@@ -43,20 +43,6 @@ Public Class CassaTests
         modForms.formMENU.ShowDialog()
         ' The end of its modal loop closes it once more, and the closing turns the timer on again.
         modForms.formMENU.TimerRefresh.Enabled = False
-    End Sub
-
-    ''' <summary>Runs Azione from the form's message loop once Condizione holds (its Load has filled it).</summary>
-    Private Shared Sub Pronto(ByVal Condizione As Func(Of Boolean), ByVal Azione As Action)
-        ' A wait left over (its screen gone without the condition) ends, and acts on no later test.
-        Dim Fine As Date = Now.AddSeconds(10)
-        Dim Attesa As New Timer With {.Interval = 30}
-        AddHandler Attesa.Tick, Sub()
-                                    If Now > Fine Then Attesa.Dispose() : Return
-                                    If Not Condizione() Then Return
-                                    Attesa.Dispose()
-                                    Azione()
-                                End Sub
-        Attesa.Start()
     End Sub
 
     ''' <summary>Scrolls the bar with its arrows until button b shows, then presses it.</summary>
@@ -89,13 +75,13 @@ Public Class CassaTests
 
     ''' <summary>Visite, Incassi e sospesi, Sospesi, then "Sospesi" on the customer in row Riga.</summary>
     Private Shared Sub SospesiDelCliente(ByVal d As Dialoghi, ByVal Riga As Integer, ByVal Azione As Action(Of frmSospesi))
-        d.Quando(Of frmCreditori)(Sub(f) Pronto(Function() f.Enabled,
+        d.Quando(Of frmCreditori)(Sub(f) Appena(Function() f.Enabled,
                                                 Sub()
                                                     f.dgSospesiTot.CurrentRowIndex = Riga
                                                     f.LantaviaPulsantiera1.btnDue.PerformClick()
                                                     f.LantaviaPulsantiera1.btnUno.PerformClick()
                                                 End Sub))
-        d.Quando(Of frmSospesi)(Sub(f) Pronto(Function() f.Enabled, Sub()
+        d.Quando(Of frmSospesi)(Sub(f) Appena(Function() f.Enabled, Sub()
                                                                         Azione(f)
                                                                         Premi(f.LantaviaPulsantiera1, f.LantaviaPulsantiera1.btnUno)
                                                                     End Sub))
@@ -114,7 +100,7 @@ Public Class CassaTests
     Public Sub J23_SospesiPerClienteEScaduti()
         Dim Tutti As String = "", Scaduti As String = "", Aperto As String = ""
         Using d As New Dialoghi()
-            d.Quando(Of frmCreditori)(Sub(f) Pronto(Function() f.Enabled,
+            d.Quando(Of frmCreditori)(Sub(f) Appena(Function() f.Enabled,
                                                     Sub()
                                                         Dim Righe = Function() String.Join("|", CType(f.dgSospesiTot.DataSource, DataView).Cast(Of DataRowView).Select(Function(r) r("RagioneSociale1").ToString & " " & r("ImportoS").ToString.Trim))
                                                         Tutti = Righe()
@@ -123,7 +109,7 @@ Public Class CassaTests
                                                         Premi(f.LantaviaPulsantiera1, f.LantaviaPulsantiera1.btnDue)
                                                         Premi(f.LantaviaPulsantiera1, f.LantaviaPulsantiera1.btnUno)
                                                     End Sub))
-            d.Quando(Of frmSospesi)(Sub(f) Pronto(Function() f.Enabled,
+            d.Quando(Of frmSospesi)(Sub(f) Appena(Function() f.Enabled,
                                                   Sub()
                                                       Aperto = String.Join("|", f.cCodice.Text, f.cRagioneSociale1.Text, CType(f.dgSospesi.DataSource, DataView).Count, f.lTotSospesi.Text)
                                                       f.LantaviaPulsantiera1.btnUno.PerformClick()
@@ -196,7 +182,7 @@ Public Class CassaTests
         Main.EseguiSQL("INSERT INTO Incassi (Agente, Incasso, Annullato, Cliente, Importo, RifSospeso, DocumentoTestaStampa, Stampato, InHost) VALUES (1, 2, 0, 1, 80, 2, -1, 0, 0)")
         Dim Elenco As String = "", Totale As String = ""
         Using d As New Dialoghi(DialogResult.OK, DialogResult.Yes)
-            d.Quando(Of frmIncassi)(Sub(f) Pronto(Function() f.Enabled AndAlso f.lTotIncassi.Text.Contains("="),
+            d.Quando(Of frmIncassi)(Sub(f) Appena(Function() f.Enabled AndAlso f.lTotIncassi.Text.Contains("="),
                                                   Sub()
                                                       Elenco = String.Join("|", CType(f.dgIncassi.DataSource, DataView).Cast(Of DataRowView).Select(Function(r) r("TipoIncasso").ToString & " " & r("RagioneSociale1").ToString & " " & r("ImportoS").ToString.Trim))
                                                       f.LantaviaPulsantiera1.btnTre.PerformClick()
@@ -220,13 +206,13 @@ Public Class CassaTests
     Public Sub J28_AssegnoCircolare()
         Dim Righe As Integer = -1
         Using d As New Dialoghi()
-            d.Quando(Of frmAssegni)(Sub(f) Pronto(Function() f.lTotAssegni.Text.Contains("="),
+            d.Quando(Of frmAssegni)(Sub(f) Appena(Function() f.lTotAssegni.Text.Contains("="),
                                                   Sub()
                                                       f.LantaviaPulsantiera1.btnDue.PerformClick()
                                                       Righe = CType(f.dgAssegni.DataSource, DataView).Count
                                                       f.LantaviaPulsantiera1.btnUno.PerformClick()
                                                   End Sub))
-            d.Quando(Of frmAssegno)(Sub(f) Pronto(Function() f.cGiornoMese.DataSource IsNot Nothing,
+            d.Quando(Of frmAssegno)(Sub(f) Appena(Function() f.cGiornoMese.DataSource IsNot Nothing,
                                                   Sub()
                                                       f.cImporto.Text = "250,50"
                                                       f.cGiornoMese.SelectedValue = 999S
@@ -254,7 +240,7 @@ Public Class CassaTests
         Main.EseguiSQL("INSERT INTO Assegni (Agente, Assegno, Annullato, Cliente, DataIncasso, DataAssegno, Importo, InHost) VALUES (1, 1, 0, 1, '20261214', '20261214', 100, 0)")
         Dim Contanti As String = "", Riletto As String = ""
         Using d As New Dialoghi()
-            d.Quando(Of frmCassa)(Sub(f) Pronto(Function() f.MI1.Text <> "",
+            d.Quando(Of frmCassa)(Sub(f) Appena(Function() f.MI1.Text <> "",
                                                 Sub()
                                                     Contanti = f.txtTotIncasso.Text
                                                     f.nud50.Text = "1"
@@ -265,7 +251,7 @@ Public Class CassaTests
             Menu(d, 2, 3, 4)
         End Using
         Using d As New Dialoghi()
-            d.Quando(Of frmCassa)(Sub(f) Pronto(Function() f.MI1.Text <> "",
+            d.Quando(Of frmCassa)(Sub(f) Appena(Function() f.MI1.Text <> "",
                                                 Sub()
                                                     Riletto = f.nud50.Text & " " & f.nud10.Text & " " & f.cImporto.Text
                                                     f.nud50.Text = "0"
@@ -292,7 +278,7 @@ Public Class CassaTests
         Main.EseguiSQL("INSERT INTO Incassi (Agente, Incasso, Annullato, Cliente, Importo, RifSospeso, DocumentoTestaStampa, Stampato, InHost) VALUES (1, 1, 0, 1, 125.5, 1, -1, 0, 0)")
         Dim Incassato As String = ""
         Using d As New Dialoghi()
-            d.Quando(Of frmNotaSpese)(Sub(f) Pronto(Function() f.MI1.Text <> "",
+            d.Quando(Of frmNotaSpese)(Sub(f) Appena(Function() f.MI1.Text <> "",
                                                     Sub()
                                                         Incassato = f.txtTotIncasso.Text
                                                         f.txtVoce1.Text = "45,30"

@@ -86,21 +86,7 @@ Public Class ClientiTests
 
     ''' <summary>Acts on a form of type T the program opens, once Pronto says its Load is done.</summary>
     Private Shared Sub Pronta(Of T As Form)(ByVal d As Dialoghi, ByVal Pronto As Func(Of T, Boolean), ByVal Azione As Action(Of T))
-        d.Quando(Of T)(Sub(f) Quando(Function() Pronto(f), Sub() Azione(f)))
-    End Sub
-
-    ''' <summary>Runs Azione once Pronto holds, polling from the form's loop.</summary>
-    Private Shared Sub Quando(ByVal Pronto As Func(Of Boolean), ByVal Azione As Action)
-        ' A wait left over (its screen gone without the condition) ends, and acts on no later test.
-        Dim Fine As Date = Now.AddSeconds(10)
-        Dim t As New Timer With {.Interval = 30}
-        AddHandler t.Tick, Sub()
-                               If Now > Fine Then t.Dispose() : Return
-                               If Not Pronto() Then Return
-                               t.Dispose()
-                               Azione()
-                           End Sub
-        t.Start()
+        d.Quando(Of T)(Sub(f) Appena(Function() Pronto(f), Sub() Azione(f)))
     End Sub
 
     <Fact>

@@ -48,15 +48,7 @@ Public Class GiornataEsportata
                                    End Sub)
             ' The review of the collections is left once it has loaded them (its Load lets the
             ' messages run before it reads them, and closing empties its data).
-            d.Quando(Of frmIncassi)(Sub(x)
-                                        Dim t As New Timer With {.Interval = 30, .Enabled = True}
-                                        AddHandler t.Tick, Sub()
-                                                               If x.Enabled AndAlso x.dgIncassi.DataSource IsNot Nothing Then
-                                                                   t.Dispose()
-                                                                   x.Close()
-                                                               End If
-                                                           End Sub
-                                    End Sub)
+            d.Quando(Of frmIncassi)(Sub(x) Appena(Function() x.Enabled AndAlso x.dgIncassi.DataSource IsNot Nothing, AddressOf x.Close))
             f.LoadMe()
             f.ShowDialog()
             Messaggi.AddRange(d.Messaggi)

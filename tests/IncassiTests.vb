@@ -151,16 +151,10 @@ Public Class IncassiTests
         Dim Totale As String = Nothing
         Using d As New Dialoghi()
             ' The form fills its fields in Load after letting events run: read them once there.
-            d.Quando(Of frmAssegni)(Sub(f)
-                                        Dim t As New Timer With {.Interval = 30}
-                                        AddHandler t.Tick, Sub()
-                                                               If f.cTotIncasso.Text = "" Then Return
-                                                               t.Dispose()
-                                                               Totale = f.cTotIncasso.Text
-                                                               f.Close()
-                                                           End Sub
-                                        t.Start()
-                                    End Sub)
+            d.Quando(Of frmAssegni)(Sub(f) Appena(Function() f.cTotIncasso.Text <> "", Sub()
+                                                                                  Totale = f.cTotIncasso.Text
+                                                                                  f.Close()
+                                                                              End Sub))
             modDocumenti.Assegni(7, "ROSSI", True)
         End Using
         Assert.Equal(50D.ToString("C"), Totale)

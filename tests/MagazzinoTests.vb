@@ -60,23 +60,6 @@ Public Class MagazzinoTests
     End Sub
 
     ''' <summary>
-    ''' Runs Azione once Condizione holds: a form shows, and so meets Dialoghi, while its Load is
-    ''' still filling it (the menu's Start, the stock's DoEvents).
-    ''' </summary>
-    Private Shared Sub Pronto(ByVal Condizione As Func(Of Boolean), ByVal Azione As Action)
-        ' A wait left over (its screen gone without the condition) ends, and acts on no later test.
-        Dim Fine As Date = Now.AddSeconds(10)
-        Dim Attesa As New Timer With {.Interval = 50}
-        AddHandler Attesa.Tick, Sub()
-                                    If Now > Fine Then Attesa.Dispose() : Return
-                                    If Not Condizione() Then Return
-                                    Attesa.Dispose()
-                                    Azione()
-                                End Sub
-        Attesa.Start()
-    End Sub
-
-    ''' <summary>
     ''' The print dialog starts printing when the handheld activates it; Xvfb has no window manager
     ''' to activate a window, so the test does.
     ''' </summary>
@@ -139,7 +122,7 @@ Public Class MagazzinoTests
         Main.EseguiSQL("UPDATE Progressivi SET QtaIniziale = 0 WHERE Articolo = 3")
         Dim Viste As New List(Of String)
         Using d As New Dialoghi()
-            d.Quando(Of frmQuantita)(Sub(f) Pronto(Function() f.dgArticoli.DataSource IsNot Nothing, Sub()
+            d.Quando(Of frmQuantita)(Sub(f) Appena(Function() f.dgArticoli.DataSource IsNot Nothing, Sub()
                                          Dim Vista = Sub() Viste.Add(f.LantaviaTitolo1.Titolo & ": " & String.Join(", ", CType(f.dgArticoli.DataSource, DataView).Cast(Of DataRowView).Select(Function(r) r("Descrizione") & " " & CDec(r("TotDisponibile")).ToString("0"))))
                                          Vista()
                                          f.LantaviaPulsantiera1.btnDue.PerformClick()

@@ -84,15 +84,7 @@ Public Class ScambioTests
                                    x.cmbTX.SelectedIndex = Modo
                                    x.BeginInvoke(New MethodInvoker(AddressOf x.cmdStart.PerformClick))
                                End Sub)
-        d.Quando(Of frmIncassi)(Sub(x)
-                                    Dim t As New Timer With {.Interval = 30, .Enabled = True}
-                                    AddHandler t.Tick, Sub()
-                                                           If x.Enabled AndAlso x.dgIncassi.DataSource IsNot Nothing Then
-                                                               t.Dispose()
-                                                               x.Close()
-                                                           End If
-                                                       End Sub
-                                End Sub)
+        d.Quando(Of frmIncassi)(Sub(x) Appena(Function() x.Enabled AndAlso x.dgIncassi.DataSource IsNot Nothing, AddressOf x.Close))
         d.Quando(Of frmTrasfer)(Sub(f)
                                     Dim Inizio As Date = Now
                                     Dim Attesa As New Timer With {.Interval = 100, .Enabled = True}

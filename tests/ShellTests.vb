@@ -68,24 +68,6 @@ Public Class ShellTests
         f.cmdSI.PerformClick()
     End Sub
 
-    ''' <summary>
-    ''' Runs Azione once Pronto holds, as a person acts once the screen has loaded (a form's Load
-    ''' pumps messages before it has read its data), from a timer of its own so that Dialoghi goes
-    ''' on answering the windows Azione opens.
-    ''' </summary>
-    Private Shared Sub Appena(ByVal Pronto As Func(Of Boolean), ByVal Azione As Action)
-        ' A wait left over (its screen gone without the condition) ends, and acts on no later test.
-        Dim Fine As Date = Now.AddSeconds(10)
-        Dim Attesa As New Timer With {.Interval = 100}
-        AddHandler Attesa.Tick, Sub()
-                                    If Now > Fine Then Attesa.Dispose() : Return
-                                    If Not Pronto() Then Return
-                                    Attesa.Dispose()
-                                    Azione()
-                                End Sub
-        Attesa.Start()
-    End Sub
-
     ''' <summary>The login: Pw typed in the password field, then Avvia.</summary>
     Private Shared Sub Entra(ByVal f As frmSplash, ByVal Pw As String)
         f.cPassword.Text = Pw

@@ -48,15 +48,7 @@ Public Class VenditeTests
 
     ''' <summary>Runs a button of a screen once its Load has enabled it and no screen it opened is over it, as a tap does.</summary>
     Private Shared Sub Premi(ByVal f As Form, ByVal Azione As Action)
-        ' A wait left over (its screen gone without the condition) ends, and acts on no later test.
-        Dim Fine As Date = Now.AddSeconds(10)
-        Dim Attesa As New Timer With {.Interval = 30, .Enabled = True}
-        AddHandler Attesa.Tick, Sub()
-                                    If Now > Fine Then Attesa.Dispose() : Return
-                                    If Not f.Enabled OrElse Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal) IsNot f Then Return
-                                    Attesa.Dispose()
-                                    Azione()
-                                End Sub
+        Appena(Function() f.Enabled AndAlso Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal) Is f, Azione)
     End Sub
 
     ''' <summary>Taps button Numero of a button bar, first scrolling the bar with its arrows as a person does.</summary>
