@@ -75,14 +75,11 @@ Public Class ShellTests
     End Sub
 
     ''' <summary>
-    ''' Login acts on the splash once its Start has filled it and opened the database and its Load
-    ''' has returned (a new database's DoEvents in it pumps messages with the fields ready, and a
-    ''' login from there closed the splash before Application.Run showed it), then Menu acts on the
-    ''' menu once it has loaded.
+    ''' Login acts on the splash once its Start has filled it and opened the database, then Menu
+    ''' acts on the menu once it has loaded.
     ''' </summary>
     Private Shared Sub Accesso(ByVal d As Dialoghi, ByVal Login As Action(Of frmSplash), ByVal Menu As Action(Of frmMenu))
-        d.Quando(Of frmSplash)(Sub(f) Appena(Function() f.Visible AndAlso f.Enabled AndAlso f.cmdStart.Enabled AndAlso Main.gConn.State = ConnectionState.Open AndAlso
-                                                 Not New Diagnostics.StackTrace().GetFrames.Any(Function(s) s.GetMethod.Name = "frmSplash_Load"),
+        d.Quando(Of frmSplash)(Sub(f) Appena(Function() f.Visible AndAlso f.Enabled AndAlso f.cmdStart.Enabled AndAlso Main.gConn.State = ConnectionState.Open,
                                              Sub() Login(f)))
         d.Quando(Of frmMenu)(Sub(f) Appena(Function() f.Enabled, Sub() Menu(f)))
     End Sub

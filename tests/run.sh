@@ -20,7 +20,10 @@ if ! (exec 3<>/dev/tcp/127.0.0.1/21) 2>/dev/null; then
   for i in $(seq 50); do (exec 3<>/dev/tcp/127.0.0.1/21) 2>/dev/null && break; sleep 0.1; done
 fi
 RUNNER="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-export MONO_IOMAP=all LANG=it_IT.UTF-8
+# libgdiplus' font code is not thread-safe: a Font finalized on the finalizer thread while the forms
+# make fonts once crashed the run (double free in GdipDeleteFont). A large nursery keeps collections
+# mid-test rare; Ambiente.NuovoDatabase collects and finalizes with the forms' thread waiting.
+export MONO_IOMAP=all LANG=it_IT.UTF-8 MONO_GC_PARAMS=nursery-size=512m
 OUT=$(mktemp)
 xvfb-run -a -s "-screen 0 480x640x24" mono "$RUNNER" tests/bin/Debug/Dorvalin.Tests.dll -noshadow -parallel none "$@" 2>&1 | tee "$OUT"
 total=$(grep -oE "Total: [0-9]+" "$OUT" | tail -1 | grep -oE "[0-9]+")
@@ -30,5 +33,6 @@ skipped=$(grep -oE "Skipped: [0-9]+" "$OUT" | tail -1 | grep -oE "[0-9]+")
 rm -f "$OUT"
 [ -n "$FTPPID" ] && kill "$FTPPID"
 total=${total:-0}; failed=$(( ${failed:-1} + ${errors:-0} )); skipped=${skipped:-0}
-echo "$(( total - failed - skipped )) passed, $failed failed"
+passed=$(( total - failed - skipped )); [ "$passed" -lt 0 ] && passed=0
+echo "$passed passed, $failed failed"
 [ "$failed" = 0 ] && [ "$total" -gt 0 ]
