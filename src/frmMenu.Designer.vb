@@ -209,6 +209,7 @@ Partial Class frmMenu
         '
         'btnDataV
         '
+        Me.btnDataV.Font = New System.Drawing.Font("Tahoma", 7.0!, System.Drawing.FontStyle.Regular)
         Me.btnDataV.Location = New System.Drawing.Point(4, 47)
         Me.btnDataV.Name = "btnDataV"
         Me.btnDataV.Size = New System.Drawing.Size(71, 20)
@@ -274,6 +275,7 @@ Partial Class frmMenu
         '
         'btnDataO
         '
+        Me.btnDataO.Font = New System.Drawing.Font("Tahoma", 7.0!, System.Drawing.FontStyle.Regular)
         Me.btnDataO.Location = New System.Drawing.Point(4, 59)
         Me.btnDataO.Name = "btnDataO"
         Me.btnDataO.Size = New System.Drawing.Size(72, 20)

@@ -558,9 +558,9 @@ Public Class frmMenu
     End Sub
 
 
-    Private Sub frmMenu_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmMenu_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
         ' The splash is hidden on the first activation. The device info is refreshed on every
-        ' activation.
+        ' activation and when the menu is first shown (Mono may raise no Activated for it).
         If (mfSplash.Visible) Then
             mfSplash.Visible = False
         End If
@@ -578,6 +578,15 @@ Public Class frmMenu
 
         GestioneChiusura()
     End Sub
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+        ' Enter reaches frmMenu_KeyPress, as on the handheld, instead of clicking the focused slot.
+        If keyData = Keys.Enter Then
+            frmMenu_KeyPress(Me, New KeyPressEventArgs(ChrW(13)))
+            Return True
+        End If
+        Return MyBase.ProcessDialogKey(keyData)
+    End Function
+
     Private Sub frmMenu_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
         ' Esc and "0" both run slot 5. "1" to "4" run slots 1 to 4. Enter opens the context menu
         ' at (5, 5). A disabled slot ignores its key.
@@ -594,10 +603,10 @@ Public Class frmMenu
                 p.X = 5
                 p.Y = 5
 
-                ' While this flag is True, Pulsanti_Click ignores button and picture clicks. It is
-                ' cleared only in MenuContestuale_Click, after a context item has run.
+                ' While the context menu is open, Pulsanti_Click ignores button and picture clicks.
                 Me.bMenuContestualeAttivo = True
                 Me.CM.Show(Me, p)
+                Me.bMenuContestualeAttivo = False
 
             Case 49
                 e.Handled = True

@@ -90,12 +90,11 @@ Public Class ShellTests
     End Sub
 
     ''' <summary>
-    ''' The menu opened as the splash opens it after the login, activated as the device activates
-    ''' it (Mono does not without a window manager); Menu acts on it once loaded, then Uscita.
+    ''' The menu opened as the splash opens it after the login; Menu acts on it once loaded, then
+    ''' Uscita.
     ''' </summary>
     Private Shared Sub ApriMenu(ByVal d As Dialoghi, ByVal Menu As Action(Of frmMenu))
         d.Quando(Of frmMenu)(Sub(f) Appena(Function() f.Enabled, Sub()
-                                                                     GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
                                                                      Menu(f)
                                                                      Esci(f)
                                                                  End Sub))
@@ -248,7 +247,42 @@ Public Class ShellTests
     End Sub
 
     ''' <summary>
-    ''' J7: on activation the panel shows the device's battery (the stand-in's: full, on mains),
+    ''' J6: Enter, which reaches the slot that has the focus, opens the context menu; closed with no
+    ''' choice, the slots answer again; an item chosen in it runs its command (Uscita, declined).
+    ''' </summary>
+    <Fact>
+    Public Sub J6_InvioApreIlMenuContestuale()
+        Ambiente.NuovoDatabase()
+        Dim Visti As New List(Of String)
+        Using d As New Dialoghi(DialogResult.No, DialogResult.No, DialogResult.Yes)
+            Setup(d, Amministratore, Amministratore)
+            ApriMenu(d, Sub(f)
+                            ' The person at the open context menu closes it with no choice, or chooses Scelta.
+                            Dim Tracker As Object = GetType(Menu).GetField("tracker", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f.CM)
+                            Dim Scelta As MenuItem = Nothing
+                            AddHandler f.CM.Popup, Sub() Appena(Function() True, Sub()
+                                                                                     Visti.Add("menu")
+                                                                                     If Scelta Is Nothing Then
+                                                                                         Tracker.GetType.GetMethod("Deactivate", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tracker, Nothing)
+                                                                                     Else
+                                                                                         Tracker.GetType.GetMethod("ExecFocusedItem", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tracker, {f.CM, Scelta})
+                                                                                     End If
+                                                                                 End Sub)
+                            Dim Invio As Message = Message.Create(f.btnVoce5.Handle, &H100, New IntPtr(Keys.Enter), IntPtr.Zero)
+                            f.btnVoce5.PreProcessMessage(Invio)
+                            Clic(f.btnVoce2)
+                            Visti.Add(f.lbTitolo.Text)
+                            Clic(f.btnVoce5)
+                            Scelta = f.CM.MenuItems(4)
+                            f.btnVoce5.PreProcessMessage(Invio)
+                        End Sub)
+            Assert.Equal({"Si desidera uscire dall'applicazione?", "Accedere ai SETTAGGI?", "Si desidera uscire dall'applicazione?"}, d.Messaggi)
+        End Using
+        Assert.Equal({"menu", "Dorvalin Visite", "menu"}, Visti)
+    End Sub
+
+    ''' <summary>
+    ''' J7: once the menu is shown, the panel shows the device's battery (the stand-in's: full, on mains),
     ''' the active printer, the agent and today's date, in the portrait layout of the screen.
     ''' </summary>
     <Fact>
