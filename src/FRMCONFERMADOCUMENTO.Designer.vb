@@ -72,7 +72,7 @@ Partial Public Class frmConfermaDocumento
         'cmdConferma
         '
         Me.cmdConferma.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.cmdConferma.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold)
+        Me.cmdConferma.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold)
         Me.cmdConferma.Location = New System.Drawing.Point(131, 216)
         Me.cmdConferma.Name = "cmdConferma"
         Me.cmdConferma.Size = New System.Drawing.Size(106, 28)
@@ -112,7 +112,7 @@ Partial Public Class frmConfermaDocumento
         '
         'lTotDocumento
         '
-        Me.lTotDocumento.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold)
+        Me.lTotDocumento.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold)
         Me.lTotDocumento.ForeColor = System.Drawing.Color.Black
         Me.lTotDocumento.Location = New System.Drawing.Point(116, 79)
         Me.lTotDocumento.Name = "lTotDocumento"
@@ -121,7 +121,7 @@ Partial Public Class frmConfermaDocumento
         '
         'lIncassato
         '
-        Me.lIncassato.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold)
+        Me.lIncassato.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold)
         Me.lIncassato.ForeColor = System.Drawing.Color.Black
         Me.lIncassato.Location = New System.Drawing.Point(116, 102)
         Me.lIncassato.Name = "lIncassato"
@@ -131,7 +131,7 @@ Partial Public Class frmConfermaDocumento
         'cmdRielabora
         '
         Me.cmdRielabora.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.cmdRielabora.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold)
+        Me.cmdRielabora.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold)
         Me.cmdRielabora.Location = New System.Drawing.Point(130, 286)
         Me.cmdRielabora.Name = "cmdRielabora"
         Me.cmdRielabora.Size = New System.Drawing.Size(106, 28)
@@ -166,7 +166,7 @@ Partial Public Class frmConfermaDocumento
         'lData
         '
         Me.lData.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.lData.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.lData.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Bold)
         Me.lData.Location = New System.Drawing.Point(174, 23)
         Me.lData.Name = "lData"
         Me.lData.Size = New System.Drawing.Size(65, 16)
@@ -175,7 +175,7 @@ Partial Public Class frmConfermaDocumento
         '
         'lFixTot
         '
-        Me.lFixTot.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.lFixTot.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.25!, System.Drawing.FontStyle.Bold)
         Me.lFixTot.ForeColor = System.Drawing.Color.Black
         Me.lFixTot.Location = New System.Drawing.Point(0, 79)
         Me.lFixTot.Name = "lFixTot"
@@ -184,7 +184,7 @@ Partial Public Class frmConfermaDocumento
         '
         'lFixInc
         '
-        Me.lFixInc.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.lFixInc.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.25!, System.Drawing.FontStyle.Bold)
         Me.lFixInc.ForeColor = System.Drawing.Color.Black
         Me.lFixInc.Location = New System.Drawing.Point(1, 102)
         Me.lFixInc.Name = "lFixInc"

@@ -95,7 +95,7 @@ Partial Class frmAccontoSaldo
         Me.cTotSospeso.ForeColor = System.Drawing.Color.Maroon
         Me.cTotSospeso.Location = New System.Drawing.Point(88, 64)
         Me.cTotSospeso.Name = "cTotSospeso"
-        Me.cTotSospeso.Size = New System.Drawing.Size(144, 16)
+        Me.cTotSospeso.Size = New System.Drawing.Size(144, 18)
         Me.cTotSospeso.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
         'lTotSospeso
@@ -131,7 +131,7 @@ Partial Class frmAccontoSaldo
         '
         'cImpMinimo
         '
-        Me.cImpMinimo.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Regular)
+        Me.cImpMinimo.Font = New System.Drawing.Font("Tahoma", 9.5!, System.Drawing.FontStyle.Regular)
         Me.cImpMinimo.ForeColor = System.Drawing.Color.Maroon
         Me.cImpMinimo.Location = New System.Drawing.Point(88, 82)
         Me.cImpMinimo.Name = "cImpMinimo"
@@ -147,7 +147,7 @@ Partial Class frmAccontoSaldo
         Me.cRifSospeso.ForeColor = System.Drawing.Color.Maroon
         Me.cRifSospeso.Location = New System.Drawing.Point(29, 44)
         Me.cRifSospeso.Name = "cRifSospeso"
-        Me.cRifSospeso.Size = New System.Drawing.Size(208, 16)
+        Me.cRifSospeso.Size = New System.Drawing.Size(208, 18)
         '
         'lRifSospeso
         '

@@ -92,7 +92,7 @@ Partial Class frmAssegni
         Me.cTotIncasso.ForeColor = System.Drawing.Color.Maroon
         Me.cTotIncasso.Location = New System.Drawing.Point(94, 123)
         Me.cTotIncasso.Name = "cTotIncasso"
-        Me.cTotIncasso.Size = New System.Drawing.Size(150, 16)
+        Me.cTotIncasso.Size = New System.Drawing.Size(150, 17)
         'CM
         Me.CM.MenuItems.Add(Me.MI1)
         Me.CM.MenuItems.Add(Me.MI2)

@@ -131,7 +131,7 @@ Partial Class frmAssegno
 		'
 		'lDataAssegno
 		'
-		Me.lDataAssegno.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold)
+		Me.lDataAssegno.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.75!, System.Drawing.FontStyle.Bold)
 		Me.lDataAssegno.Location = New System.Drawing.Point(2, 116)
 		Me.lDataAssegno.Name = "lDataAssegno"
 		Me.lDataAssegno.Size = New System.Drawing.Size(122, 22)

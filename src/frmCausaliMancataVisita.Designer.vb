@@ -62,7 +62,7 @@ Partial Class frmCausaliMancataVisita
         Me.lCodiceVal.Font = New System.Drawing.Font("Tahoma", 10.0!, System.Drawing.FontStyle.Bold)
         Me.lCodiceVal.Location = New System.Drawing.Point(60, 72)
         Me.lCodiceVal.Name = "lCodiceVal"
-        Me.lCodiceVal.Size = New System.Drawing.Size(178, 16)
+        Me.lCodiceVal.Size = New System.Drawing.Size(178, 17)
         'lRagioneSociale1Val
         Me.lRagioneSociale1Val.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)

@@ -211,6 +211,7 @@ Partial Class frmClienteMod
         '
         'lListino
         '
+        Me.lListino.Font = New System.Drawing.Font("Tahoma", 9.25!, System.Drawing.FontStyle.Regular)
         Me.lListino.Location = New System.Drawing.Point(3, 162)
         Me.lListino.Name = "lListino"
         Me.lListino.Size = New System.Drawing.Size(41, 18)
@@ -257,7 +258,7 @@ Partial Class frmClienteMod
         'rbPGiuridica
         '
         Me.rbPGiuridica.Checked = True
-        Me.rbPGiuridica.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
+        Me.rbPGiuridica.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.rbPGiuridica.Location = New System.Drawing.Point(153, 137)
         Me.rbPGiuridica.Name = "rbPGiuridica"
         Me.rbPGiuridica.Size = New System.Drawing.Size(76, 20)
@@ -358,6 +359,7 @@ Partial Class frmClienteMod
         '
         'lRagioneSociale1
         '
+        Me.lRagioneSociale1.Font = New System.Drawing.Font("Tahoma", 9.25!, System.Drawing.FontStyle.Regular)
         Me.lRagioneSociale1.Location = New System.Drawing.Point(4, 2)
         Me.lRagioneSociale1.Name = "lRagioneSociale1"
         Me.lRagioneSociale1.Size = New System.Drawing.Size(102, 18)
@@ -496,6 +498,7 @@ Partial Class frmClienteMod
         '
         'lNote
         '
+        Me.lNote.Font = New System.Drawing.Font("Tahoma", 9.5!, System.Drawing.FontStyle.Regular)
         Me.lNote.Location = New System.Drawing.Point(4, 4)
         Me.lNote.Name = "lNote"
         Me.lNote.Size = New System.Drawing.Size(72, 16)
@@ -609,6 +612,7 @@ Partial Class frmClienteMod
         '
         'lQtaAnnoPrecedente
         '
+        Me.lQtaAnnoPrecedente.Font = New System.Drawing.Font("Tahoma", 9.5!, System.Drawing.FontStyle.Regular)
         Me.lQtaAnnoPrecedente.Location = New System.Drawing.Point(4, 50)
         Me.lQtaAnnoPrecedente.Name = "lQtaAnnoPrecedente"
         Me.lQtaAnnoPrecedente.Size = New System.Drawing.Size(140, 18)
@@ -702,6 +706,7 @@ Partial Class frmClienteMod
         '
         'cLunChiuso
         '
+        Me.cLunChiuso.Font = New System.Drawing.Font("Tahoma", 8.75!, System.Drawing.FontStyle.Regular)
         Me.cLunChiuso.Location = New System.Drawing.Point(8, 19)
         Me.cLunChiuso.Name = "cLunChiuso"
         Me.cLunChiuso.Size = New System.Drawing.Size(76, 14)
@@ -710,6 +715,7 @@ Partial Class frmClienteMod
         '
         'cMarChiuso
         '
+        Me.cMarChiuso.Font = New System.Drawing.Font("Tahoma", 8.75!, System.Drawing.FontStyle.Regular)
         Me.cMarChiuso.Location = New System.Drawing.Point(8, 33)
         Me.cMarChiuso.Name = "cMarChiuso"
         Me.cMarChiuso.Size = New System.Drawing.Size(76, 14)
@@ -720,12 +726,13 @@ Partial Class frmClienteMod
         '
         Me.cMerChiuso.Location = New System.Drawing.Point(8, 49)
         Me.cMerChiuso.Name = "cMerChiuso"
-        Me.cMerChiuso.Size = New System.Drawing.Size(88, 11)
+        Me.cMerChiuso.Size = New System.Drawing.Size(88, 17)
         Me.cMerChiuso.TabIndex = 3
         Me.cMerChiuso.Text = "Mercoledì"
         '
         'cGioChiuso
         '
+        Me.cGioChiuso.Font = New System.Drawing.Font("Tahoma", 8.75!, System.Drawing.FontStyle.Regular)
         Me.cGioChiuso.Location = New System.Drawing.Point(121, 16)
         Me.cGioChiuso.Name = "cGioChiuso"
         Me.cGioChiuso.Size = New System.Drawing.Size(76, 14)
@@ -734,6 +741,7 @@ Partial Class frmClienteMod
         '
         'cVenChiuso
         '
+        Me.cVenChiuso.Font = New System.Drawing.Font("Tahoma", 8.75!, System.Drawing.FontStyle.Regular)
         Me.cVenChiuso.Location = New System.Drawing.Point(121, 30)
         Me.cVenChiuso.Name = "cVenChiuso"
         Me.cVenChiuso.Size = New System.Drawing.Size(76, 14)
@@ -742,6 +750,7 @@ Partial Class frmClienteMod
         '
         'cSabChiuso
         '
+        Me.cSabChiuso.Font = New System.Drawing.Font("Tahoma", 8.75!, System.Drawing.FontStyle.Regular)
         Me.cSabChiuso.Location = New System.Drawing.Point(121, 44)
         Me.cSabChiuso.Name = "cSabChiuso"
         Me.cSabChiuso.Size = New System.Drawing.Size(76, 14)
@@ -750,7 +759,7 @@ Partial Class frmClienteMod
         '
         'lGiornoChiusura
         '
-        Me.lGiornoChiusura.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.lGiornoChiusura.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.75!, System.Drawing.FontStyle.Bold)
         Me.lGiornoChiusura.Location = New System.Drawing.Point(4, 2)
         Me.lGiornoChiusura.Name = "lGiornoChiusura"
         Me.lGiornoChiusura.Size = New System.Drawing.Size(92, 18)

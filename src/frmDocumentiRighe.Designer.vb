@@ -137,7 +137,7 @@ Partial Class frmDocumentiRighe
     '
     Me.lMsg.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
           Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.lMsg.Font = New System.Drawing.Font("Microsoft Sans Serif", 14.25!, System.Drawing.FontStyle.Bold)
+    Me.lMsg.Font = New System.Drawing.Font("Microsoft Sans Serif", 13.0!, System.Drawing.FontStyle.Bold)
     Me.lMsg.Location = New System.Drawing.Point(4, 102)
     Me.lMsg.Name = "lMsg"
     Me.lMsg.Size = New System.Drawing.Size(233, 28)

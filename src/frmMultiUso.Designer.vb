@@ -97,7 +97,7 @@
         'lblFixDD
         '
         Me.lblFixDD.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.lblFixDD.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Bold)
+        Me.lblFixDD.Font = New System.Drawing.Font("Tahoma", 8.75!, System.Drawing.FontStyle.Bold)
         Me.lblFixDD.Location = New System.Drawing.Point(3, 55)
         Me.lblFixDD.Name = "lblFixDD"
         Me.lblFixDD.Size = New System.Drawing.Size(100, 18)

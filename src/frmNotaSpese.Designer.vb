@@ -69,7 +69,7 @@ Partial Class frmNotaSpese
         Me.cmdConferma.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold)
         Me.cmdConferma.Location = New System.Drawing.Point(3, 195)
         Me.cmdConferma.Name = "cmdConferma"
-        Me.cmdConferma.Size = New System.Drawing.Size(106, 20)
+        Me.cmdConferma.Size = New System.Drawing.Size(106, 25)
         Me.cmdConferma.TabIndex = 7
         Me.cmdConferma.Text = "Conferma"
         '
@@ -79,7 +79,7 @@ Partial Class frmNotaSpese
         Me.cmdCancel.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold)
         Me.cmdCancel.Location = New System.Drawing.Point(135, 195)
         Me.cmdCancel.Name = "cmdCancel"
-        Me.cmdCancel.Size = New System.Drawing.Size(106, 20)
+        Me.cmdCancel.Size = New System.Drawing.Size(106, 25)
         Me.cmdCancel.TabIndex = 8
         Me.cmdCancel.Text = "Annulla"
         '

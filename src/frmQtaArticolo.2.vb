@@ -64,7 +64,7 @@ Partial Public Class frmQtaArticolo
         '
         'lPrezzoCLI
         '
-        Me.lPrezzoCLI.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.lPrezzoCLI.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.75!, System.Drawing.FontStyle.Bold)
         Me.lPrezzoCLI.Location = New System.Drawing.Point(4, 82)
         Me.lPrezzoCLI.Name = "lPrezzoCLI"
         Me.lPrezzoCLI.Size = New System.Drawing.Size(52, 16)
@@ -83,7 +83,7 @@ Partial Public Class frmQtaArticolo
         'cmdConferma
         '
         Me.cmdConferma.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.cmdConferma.Font = New System.Drawing.Font("Tahoma", 10.0!, System.Drawing.FontStyle.Bold)
+        Me.cmdConferma.Font = New System.Drawing.Font("Tahoma", 9.5!, System.Drawing.FontStyle.Bold)
         Me.cmdConferma.Location = New System.Drawing.Point(160, 188)
         Me.cmdConferma.Name = "cmdConferma"
         Me.cmdConferma.Size = New System.Drawing.Size(78, 26)
@@ -447,7 +447,7 @@ Partial Public Class frmQtaArticolo
         '
         'lblCausale
         '
-        Me.lblCausale.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Regular)
+        Me.lblCausale.Font = New System.Drawing.Font("Tahoma", 8.5!, System.Drawing.FontStyle.Regular)
         Me.lblCausale.Location = New System.Drawing.Point(150, 22)
         Me.lblCausale.Name = "lblCausale"
         Me.lblCausale.Size = New System.Drawing.Size(88, 22)

@@ -232,7 +232,7 @@ Partial Public Class frmSetup
         '
         'chkTCU
         '
-        Me.chkTCU.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.chkTCU.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.75!, System.Drawing.FontStyle.Bold)
         Me.chkTCU.Location = New System.Drawing.Point(8, 170)
         Me.chkTCU.Name = "chkTCU"
         Me.chkTCU.Size = New System.Drawing.Size(204, 18)
@@ -321,7 +321,7 @@ Partial Public Class frmSetup
         '
         'chkDCU
         '
-        Me.chkDCU.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.chkDCU.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.5!, System.Drawing.FontStyle.Bold)
         Me.chkDCU.Location = New System.Drawing.Point(8, 152)
         Me.chkDCU.Name = "chkDCU"
         Me.chkDCU.Size = New System.Drawing.Size(204, 18)
@@ -372,7 +372,7 @@ Partial Public Class frmSetup
         '
         'Label16
         '
-        Me.Label16.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.Label16.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Bold)
         Me.Label16.Location = New System.Drawing.Point(4, 154)
         Me.Label16.Name = "Label16"
         Me.Label16.Size = New System.Drawing.Size(82, 18)
@@ -477,7 +477,7 @@ Partial Public Class frmSetup
         '
         'Label5
         '
-        Me.Label5.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.Label5.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.75!, System.Drawing.FontStyle.Bold)
         Me.Label5.Location = New System.Drawing.Point(4, 130)
         Me.Label5.Name = "Label5"
         Me.Label5.Size = New System.Drawing.Size(82, 16)
@@ -555,7 +555,7 @@ Partial Public Class frmSetup
         '
         'chkForceRX
         '
-        Me.chkForceRX.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.chkForceRX.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!, System.Drawing.FontStyle.Bold)
         Me.chkForceRX.Location = New System.Drawing.Point(8, 154)
         Me.chkForceRX.Name = "chkForceRX"
         Me.chkForceRX.Size = New System.Drawing.Size(216, 18)
@@ -585,13 +585,13 @@ Partial Public Class frmSetup
         Me.btnDUD.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
         Me.btnDUD.Location = New System.Drawing.Point(88, 130)
         Me.btnDUD.Name = "btnDUD"
-        Me.btnDUD.Size = New System.Drawing.Size(136, 21)
+        Me.btnDUD.Size = New System.Drawing.Size(136, 22)
         Me.btnDUD.TabIndex = 5
         Me.btnDUD.Text = "08/03/2007"
         '
         'Label19
         '
-        Me.Label19.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.Label19.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Bold)
         Me.Label19.Location = New System.Drawing.Point(8, 132)
         Me.Label19.Name = "Label19"
         Me.Label19.Size = New System.Drawing.Size(70, 16)
@@ -617,7 +617,7 @@ Partial Public Class frmSetup
         '
         'Label17
         '
-        Me.Label17.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.Label17.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.5!, System.Drawing.FontStyle.Bold)
         Me.Label17.Location = New System.Drawing.Point(8, 108)
         Me.Label17.Name = "Label17"
         Me.Label17.Size = New System.Drawing.Size(70, 16)
@@ -735,7 +735,7 @@ Partial Public Class frmSetup
         '
         'chkFTPIUseDNS
         '
-        Me.chkFTPIUseDNS.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.chkFTPIUseDNS.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.5!, System.Drawing.FontStyle.Bold)
         Me.chkFTPIUseDNS.Location = New System.Drawing.Point(4, 116)
         Me.chkFTPIUseDNS.Name = "chkFTPIUseDNS"
         Me.chkFTPIUseDNS.Size = New System.Drawing.Size(204, 18)
@@ -746,7 +746,7 @@ Partial Public Class frmSetup
         '
         Me.btnTimeout.Location = New System.Drawing.Point(212, 156)
         Me.btnTimeout.Name = "btnTimeout"
-        Me.btnTimeout.Size = New System.Drawing.Size(20, 20)
+        Me.btnTimeout.Size = New System.Drawing.Size(20, 22)
         Me.btnTimeout.TabIndex = 2
         Me.btnTimeout.Text = ".."
         '
@@ -754,7 +754,7 @@ Partial Public Class frmSetup
         '
         Me.btnUPNSF.Location = New System.Drawing.Point(212, 134)
         Me.btnUPNSF.Name = "btnUPNSF"
-        Me.btnUPNSF.Size = New System.Drawing.Size(20, 20)
+        Me.btnUPNSF.Size = New System.Drawing.Size(20, 22)
         Me.btnUPNSF.TabIndex = 3
         Me.btnUPNSF.Text = ".."
         '
@@ -762,7 +762,7 @@ Partial Public Class frmSetup
         '
         Me.btnUPInt.Location = New System.Drawing.Point(212, 94)
         Me.btnUPInt.Name = "btnUPInt"
-        Me.btnUPInt.Size = New System.Drawing.Size(20, 20)
+        Me.btnUPInt.Size = New System.Drawing.Size(20, 22)
         Me.btnUPInt.TabIndex = 4
         Me.btnUPInt.Text = ".."
         '
@@ -770,7 +770,7 @@ Partial Public Class frmSetup
         '
         Me.btnUPExt.Location = New System.Drawing.Point(212, 71)
         Me.btnUPExt.Name = "btnUPExt"
-        Me.btnUPExt.Size = New System.Drawing.Size(20, 20)
+        Me.btnUPExt.Size = New System.Drawing.Size(20, 22)
         Me.btnUPExt.TabIndex = 5
         Me.btnUPExt.Text = ".."
         '
@@ -785,7 +785,7 @@ Partial Public Class frmSetup
         '
         'Label13
         '
-        Me.Label13.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.Label13.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.75!, System.Drawing.FontStyle.Bold)
         Me.Label13.Location = New System.Drawing.Point(4, 158)
         Me.Label13.Name = "Label13"
         Me.Label13.Size = New System.Drawing.Size(100, 16)
@@ -820,7 +820,7 @@ Partial Public Class frmSetup
         '
         'Label12
         '
-        Me.Label12.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.Label12.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.75!, System.Drawing.FontStyle.Bold)
         Me.Label12.Location = New System.Drawing.Point(4, 136)
         Me.Label12.Name = "Label12"
         Me.Label12.Size = New System.Drawing.Size(100, 16)
@@ -828,7 +828,7 @@ Partial Public Class frmSetup
         '
         'Label11
         '
-        Me.Label11.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.Label11.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Bold)
         Me.Label11.Location = New System.Drawing.Point(4, 96)
         Me.Label11.Name = "Label11"
         Me.Label11.Size = New System.Drawing.Size(92, 16)
@@ -836,7 +836,7 @@ Partial Public Class frmSetup
         '
         'Label10
         '
-        Me.Label10.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.Label10.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Bold)
         Me.Label10.Location = New System.Drawing.Point(4, 73)
         Me.Label10.Name = "Label10"
         Me.Label10.Size = New System.Drawing.Size(92, 16)
@@ -844,7 +844,7 @@ Partial Public Class frmSetup
         '
         'Label9
         '
-        Me.Label9.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.Label9.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.75!, System.Drawing.FontStyle.Bold)
         Me.Label9.Location = New System.Drawing.Point(4, 50)
         Me.Label9.Name = "Label9"
         Me.Label9.Size = New System.Drawing.Size(68, 16)

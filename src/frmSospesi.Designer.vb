@@ -50,7 +50,7 @@ Partial Class frmSospesi
         Me.cCodice.ForeColor = System.Drawing.Color.Maroon
         Me.cCodice.Location = New System.Drawing.Point(32, 73)
         Me.cCodice.Name = "cCodice"
-        Me.cCodice.Size = New System.Drawing.Size(90, 16)
+        Me.cCodice.Size = New System.Drawing.Size(90, 18)
         '
         'cFido
         '
@@ -58,7 +58,7 @@ Partial Class frmSospesi
         Me.cFido.ForeColor = System.Drawing.Color.Maroon
         Me.cFido.Location = New System.Drawing.Point(164, 73)
         Me.cFido.Name = "cFido"
-        Me.cFido.Size = New System.Drawing.Size(74, 16)
+        Me.cFido.Size = New System.Drawing.Size(74, 18)
         Me.cFido.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
         'lRagioneSociale1
@@ -120,7 +120,7 @@ Partial Class frmSospesi
         '
         Me.cTipoPag.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.cTipoPag.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Regular)
+        Me.cTipoPag.Font = New System.Drawing.Font("Tahoma", 9.5!, System.Drawing.FontStyle.Regular)
         Me.cTipoPag.ForeColor = System.Drawing.Color.Maroon
         Me.cTipoPag.Location = New System.Drawing.Point(60, 147)
         Me.cTipoPag.Name = "cTipoPag"
@@ -146,7 +146,7 @@ Partial Class frmSospesi
         Me.cUlterioreDes.ForeColor = System.Drawing.Color.Maroon
         Me.cUlterioreDes.Location = New System.Drawing.Point(60, 127)
         Me.cUlterioreDes.Name = "cUlterioreDes"
-        Me.cUlterioreDes.Size = New System.Drawing.Size(177, 16)
+        Me.cUlterioreDes.Size = New System.Drawing.Size(177, 18)
         '
         'Label1
         '
