@@ -623,11 +623,12 @@ Partial Module Stampe
                         Riga("UM2") = ChkNull(.Item("UM2"), "")
                         Riga("NDEC2") = ChkNull(.Item("NDEC2"), 0D)
 
-                        ' Every remaining column gets 0 or empty text, so no field of these built
-                        ' rows is left DBNull.
+                        ' Every remaining column gets 0 or empty text, and TipoRiga a sale's row type
+                        ' (the print reads it as one character), so no field of these built rows is
+                        ' left DBNull.
                         Riga("DocumentoRiga") = 0
                         Riga("NumeroRiga") = 0
-                        Riga("TipoRiga") = ""
+                        Riga("TipoRiga") = gCausaleRiga(1).TipoRiga
                         Riga("TipoOmaggio") = ""
                         Riga("AliquotaIVA") = 0
                         Riga("Quantita2") = 0
@@ -655,6 +656,8 @@ Partial Module Stampe
                         Riga("PrezzoNetto") = 0
                         Riga("PrezzoUFF1") = 0
                         Riga("TipoArticolo") = ""
+                        Riga("CodiceFornitore") = ""
+                        Riga("ScontoValore") = 0
                     End With
                     pDS.Tables("DocumentiRighe").Rows.Add(Riga)
 

@@ -620,7 +620,10 @@ Public Class frmClienteMod
         LantaviaPulsantiera1.Disabilita()
 
         ' This returns False before any confirmation, so the form stays open for correction.
-        If Not checkData() Then Return False
+        If Not checkData() Then
+            LantaviaPulsantiera1.Abilita()
+            Return False
+        End If
 
         '*
         '* TIPO PERSONA FISICA O GIURIDICA

@@ -614,7 +614,8 @@ Public Class frmMovMerce
 
 
                 Case TipoView.Agenti
-                    nRigaAgente = dgAgenti.CurrentRowIndex
+                    ' An empty list has no current row (Mono's grid gives 0 where the handheld's gives -1).
+                    nRigaAgente = If(gDS.Tables("Agenti").DefaultView.Count = 0, -1, dgAgenti.CurrentRowIndex)
                     If nRigaAgente >= 0 Then
                         pAgenteID = ChkNull(gDS.Tables("Agenti").DefaultView.Item(nRigaAgente).Item("Agente"), Decimal.Zero)
 

@@ -297,8 +297,9 @@ Partial Public Class frmQtaArticolo : Inherits System.Windows.Forms.Form
                                 pPrezzoCLI = PS.CampagnaSconto.Prezzo
                             End If
                             ' Values the operator has changed by hand are not replaced by the
-                            ' campaign discounts.
+                            ' campaign's code and discounts.
                             If Not (pPrezzoModificato Or pScontoModificato) Then
+                                pCampagnaSconto = PS.CampagnaSconto.Codice
                                 If gScontiPosVar = True Then
                                     If pPercSconto1 = 0.0 Then
                                         pCausaleSconto1 = PS.CampagnaSconto.CausaleSconto1
@@ -327,13 +328,15 @@ Partial Public Class frmQtaArticolo : Inherits System.Windows.Forms.Form
 
                         Else
                             ' Below the threshold, the customer price and the three percentages
-                            ' always return to the loaded values. Reasons and types are restored
-                            ' only if the operator has not changed price or discount.
+                            ' always return to the loaded values. Reasons and types are restored,
+                            ' and the campaign's code dropped, only if the operator has not
+                            ' changed price or discount.
                             pPrezzoCLI = PS.Prezzo
                             pPercSconto1 = PS.Sconto1
                             pPercSconto2 = PS.Sconto2
                             pPercSconto3 = PS.Sconto3
                             If Not (pPrezzoModificato Or pScontoModificato) Then
+                                pCampagnaSconto = ""
                                 pCausaleSconto1 = PS.CausaleSconto1
                                 pCausaleSconto2 = PS.CausaleSconto2
                                 pCausaleSconto3 = PS.CausaleSconto3
@@ -475,6 +478,7 @@ Partial Public Class frmQtaArticolo : Inherits System.Windows.Forms.Form
         Call UpdatePrezziScontiArt(Qta2)
 
         Me.cAliquotaIVA.Text = Format(Me.pAliquotaIVA, "#0").PadLeft(3)
+        pScriveCalcTot = True
         Me.cPercSconto1.Text = Format(Me.pPercSconto1, "##0.00").PadLeft(7)
         Me.cPercSconto2.Text = Format(Me.pPercSconto2, "##0.00").PadLeft(7)
         Me.cPercSconto3.Text = Format(Me.pPercSconto3, "##0.00").PadLeft(7)
@@ -500,6 +504,7 @@ Partial Public Class frmQtaArticolo : Inherits System.Windows.Forms.Form
         Else
             Me.cPrezzoUnitario.Text = Format(Me.pPrezzoUnitario, "##0.00").PadLeft(9)
         End If
+        pScriveCalcTot = False
         ' With no customer (CliID <= 0) the line is treated as not VAT-exempt.
         If gCliente.CliID > 0 Then
             If gCliente.EsenteIVA Then

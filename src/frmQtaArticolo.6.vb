@@ -102,13 +102,14 @@ Partial Public Class frmQtaArticolo
     End Function
 
     ''' <summary>
-    ''' Runs on every text change of the price, including assignments made in code. Any edit drops
-    ''' the promotion, its discount causes and discount types, and the X-for-Y flag. The three
+    ''' Runs on every text change of the price; a change that is not CalcTot's own write drops the
+    ''' promotion, its discount causes and discount types, and the X-for-Y flag. The three
     ''' discount percentages are kept.
     ''' </summary>
     Private Sub Controllo_CambioPrezzo()
         Dim NewPrezzo As Decimal
         cPrezzoUnitario.Text = cPrezzoUnitario.Text.Trim
+        If pScriveCalcTot Then Return
         NewPrezzo = strToDecimal(cPrezzoUnitario.Text)
         pPrezzoModificato = True
         pCampagnaSconto = ""
@@ -126,11 +127,12 @@ Partial Public Class frmQtaArticolo
 
     ''' <summary>
     ''' Unlike a price edit, a discount edit clears only the campaign and X-for-Y. The discount
-    ''' causes and types stay.
+    ''' causes and types stay. CalcTot's own writes are only trimmed.
     ''' </summary>
     Private Sub Controllo_CambioSconti(ByVal Num As Integer)
         If Num = 1 Then
             cPercSconto1.Text = cPercSconto1.Text.Trim
+            If pScriveCalcTot Then Return
             Dim Sconto As Decimal = strToDecimal(cPercSconto1.Text)
             pScontoModificato = True
             pCampagnaSconto = ""
@@ -141,6 +143,7 @@ Partial Public Class frmQtaArticolo
         End If
         If Num = 2 Then
             cPercSconto2.Text = cPercSconto2.Text.Trim
+            If pScriveCalcTot Then Return
             Dim Sconto As Decimal = strToDecimal(cPercSconto2.Text)
             pScontoModificato = True
             pCampagnaSconto = ""
@@ -151,6 +154,7 @@ Partial Public Class frmQtaArticolo
         End If
         If Num = 3 Then
             cPercSconto3.Text = cPercSconto3.Text.Trim
+            If pScriveCalcTot Then Return
             Dim Sconto As Decimal = strToDecimal(cPercSconto3.Text)
             pScontoModificato = True
             pCampagnaSconto = ""

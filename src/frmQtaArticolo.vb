@@ -47,6 +47,8 @@ Partial Public Class frmQtaArticolo
     Private pPrezzoUnitario As Decimal
     Private pPrezzoModificato As Boolean
     Private pScontoModificato As Boolean
+    ' True while CalcTot writes the price and discounts: no value typed by the agent.
+    Private pScriveCalcTot As Boolean
     Private pAliquotaIVA As Decimal
     Private pPezziPesoConfezione As Decimal
     Private pUnitaConversione As Decimal

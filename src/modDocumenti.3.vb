@@ -54,7 +54,9 @@ Partial Module modDocumenti
 
         With gDS.Tables("DocumentiRighe")
             .Columns.Add("DesTipoRiga", GetType(String))
+            ' The rows stay added ones, as the document screen takes them: a row it deletes leaves the table.
             For Each Riga As DataRow In .Rows
+                Riga.SetAdded()
                 For k As Integer = 1 To 10
                     If Convert.ToString(Riga("TipoRiga")) = gCausaleRiga(k).TipoRiga Then
                         Riga("DesTipoRiga") = gCausaleRiga(k).DesTipoRiga
@@ -63,7 +65,6 @@ Partial Module modDocumenti
                 Next
                 If gSconto1aValore = 1 Then Riga("PercSconto1") = ChkNull(Riga("ScontoValore"), 0D)
             Next
-            .AcceptChanges()
         End With
     End Sub
 
@@ -97,6 +98,8 @@ Partial Module modDocumenti
         gStampaDoc = False
         formDocumentiRighe_ShowDialog(Cliente, TipoDocumento, DocumentoTesta, NuovoDocumento, RagioneSociale, Saved, NumeroDocumento, Modificabile, MM_Segno)
         If Not Saved Then Return False
+        ' A sale marks the customer visited on the route.
+        Check_ClienteVisitato(Cliente, True)
 
         If NuovoDocumento And TipoDocumento = gTipoDocumento(gTD.MOVIMENTO_MERCE).Sigla Then
             Dim Cmd As New SqlCeCommand("INSERT INTO DocumentiTesteAltro (DocumentoTesta, Annullato, Agente, CausaleMM, AgenteScambio) " & _

@@ -194,6 +194,8 @@ Partial Module modDocumenti
 
             If GestioneINCASSO Then
                 Aggiorna_Flags(AggiornaFlags.Dopo_Incasso)
+                ' A collection marks the customer visited on the route.
+                Check_ClienteVisitato(Cliente, True)
             End If
 
         Catch ex As Exception

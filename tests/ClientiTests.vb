@@ -166,6 +166,37 @@ Public Class ClientiTests
         Assert.Equal({"0464 555123", "1"}, Testi(Riga("SELECT * FROM ClientiAltro WHERE Cliente = 99901"), "Telefono1", "IdxListinoUFF"))
     End Sub
 
+    ''' <summary>
+    ''' A new customer refused by the checks (no name) leaves the screen's buttons working; with the
+    ''' name typed, Salva inserts it.
+    ''' </summary>
+    <Fact>
+    Public Sub NuovoClienteRifiutatoPoiCorretto()
+        Sede()
+        Dim Barra As Boolean
+        Using d As New Dialoghi(DialogResult.OK, DialogResult.Yes)
+            Pronta(Of frmClienteMod)(d, Function(f) f.Enabled AndAlso f.cmbLISTINO.Items.Count > 0,
+                                     Sub(f)
+                                         f.cInidirizzo.Text = "Via Verdi 3"
+                                         f.cCAP.Text = "38062"
+                                         f.cComune.Text = "Arco"
+                                         f.cProvincia.Text = "TN"
+                                         f.cCFPartitaIva.Text = "01234567897"
+                                         f.cTelefono1.Text = "0464 555123"
+                                         f.cmbLISTINO.SelectedIndex = 1
+                                         f.LantaviaPulsantiera1.btnDue.PerformClick()
+                                         Barra = f.LantaviaPulsantiera1.btnUno.Enabled AndAlso f.LantaviaPulsantiera1.btnDue.Enabled
+                                         f.cRagioneSociale1.Text = "Trattoria Al Ponte"
+                                         ' Salva ed esci of the context menu, which answers either way.
+                                         f.MI1.PerformClick()
+                                     End Sub)
+            Clienti(d, Sub(f) f.MI3.PerformClick())
+            Assert.Equal({"Il primo campo della Ragione Sociale è obbligatorio", "Vuoi inserire questo nuovo cliente?"}, d.Messaggi)
+        End Using
+        Assert.True(Barra)
+        Assert.Equal("Trattoria Al Ponte", Convert.ToString(Main.EseguiSQL("SELECT RagioneSociale1 FROM Clienti WHERE Cliente = 99901")).Trim)
+    End Sub
+
     <Fact>
     Public Sub ModificaDelClienteDellaSede()
         Sede()

@@ -188,9 +188,14 @@ Public Class MagazzinoTests
         End Try
     End Sub
 
-    ''' <summary>Inizio giornata, Stampa bolla XE: the integration document is printed and confirmed as the day's first.</summary>
-    <Fact>
-    Public Sub J37_BollaXEDalMenuStampataEConfermata()
+    ''' <summary>
+    ''' Inizio giornata, Stampa bolla XE: the integration document is printed and confirmed as the
+    ''' day's first; INTEGRALE prints the rows summed over the integrations, as rows built anew.
+    ''' </summary>
+    <Theory>
+    <InlineData(CInt(Main.gBollaXE.INTEGRATIVA))>
+    <InlineData(CInt(Main.gBollaXE.INTEGRALE))>
+    Public Sub J37_BollaXEDalMenuStampataEConfermata(ByVal Gestione As Integer)
         Main.Aggiorna_Flags(Main.AggiornaFlags.Inizio_Giorno, True)
         Main.EseguiSQL("DELETE FROM DocumentiTeste")
         Main.EseguiSQL("DELETE FROM DocumentiRighe")
@@ -198,9 +203,10 @@ Public Class MagazzinoTests
         Main.EseguiSQL("INSERT INTO DocumentiTeste (DocumentoTesta, Annullato, Agente, Cliente, TipoDocumento, NumeroDocumento) VALUES (3, 0, 1, 1, 'F', 13)")
         Main.EseguiSQL("INSERT INTO DocumentiRighe (DocumentoTesta, DocumentoRiga, Annullato, Agente, NumeroRiga, TipoRiga, Articolo, Lotto, Quantita1) VALUES (3, 1, 0, 1, 1, '1', 2, '', 9)")
         Dim Doc As Integer = modDocumenti.Genera_PrimaBollaXE()
-        Main.gGestioneBollaXE = Main.gBollaXE.INTEGRATIVA
+        Main.gGestioneBollaXE = Gestione
         Try
-            Using d As New Dialoghi(DialogResult.Yes, DialogResult.No)
+            ' No answers left for a failed print too, so it ends instead of being reprinted again and again.
+            Using d As New Dialoghi(DialogResult.Yes, DialogResult.No, DialogResult.No, DialogResult.No)
                 Stampa(d)
                 Menu(d, 1, 2)
                 Assert.Equal({"Stampare BOLLA XE?", "RISTAMPARE il documento?"}, d.Messaggi)
@@ -249,6 +255,27 @@ Public Class MagazzinoTests
         Assert.Matches("(?m)^MOV\.MERC N\. \d+/", Testo)
         Assert.Matches("(?m)^CARICO +Carico da magazzino", Testo)
         Assert.Matches("(?m)^ACQ05 +Acqua naturale 0,5 l", Testo)
+    End Sub
+
+    ''' <summary>
+    ''' Inizio giornata, Movimenti merce, Scambio tra agenti with no other agent: Conf. on the empty
+    ''' agent list asks for an agent; Esci, back on the causali, and Esci again leave with no movement.
+    ''' </summary>
+    <Fact>
+    Public Sub J38_ScambioTraAgentiSenzaAltriAgentiChiedeLAgente()
+        Main.EseguiSQL("DELETE FROM DocumentiTeste")
+        Using d As New Dialoghi()
+            d.Quando(Of frmMovMerce)(Sub(f) f.BeginInvoke(New MethodInvoker(Sub()
+                                                                                 f.dgCMM.CurrentRowIndex = 1
+                                                                                 f.LantaviaPulsantiera1.btnDue.PerformClick()
+                                                                                 f.LantaviaPulsantiera1.btnDue.PerformClick()
+                                                                                 f.LantaviaPulsantiera1.btnUno.PerformClick()
+                                                                                 f.LantaviaPulsantiera1.btnUno.PerformClick()
+                                                                             End Sub)))
+            Menu(d, 1, 3)
+            Assert.Equal({"Occorre specificare un Agente!"}, d.Messaggi)
+        End Using
+        Assert.Equal(0, CInt(Main.EseguiSQL("SELECT COUNT(*) FROM DocumentiTeste")))
     End Sub
 
     ''' <summary>

@@ -216,6 +216,38 @@ Public Class VenditeTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A row deleted (Elim.) from a stored document opened with Mod.D. is gone once the screen is
+    ''' left and the sale confirmed; the document keeps its other row.
+    ''' </summary>
+    <Fact>
+    Public Sub RigaEliminataDalDocumentoModificato()
+        Main.gAbilitaTastoModificaDocumento = True
+        Main.gModificaDocumentoStampato = True
+        DocumentoSalvato()
+        Valore("INSERT INTO DocumentiRighe (DocumentoTesta, DocumentoRiga, Annullato, Agente, NumeroRiga, TipoRiga, TipoOmaggio, Articolo, Lotto, AliquotaIva, " &
+               "Quantita1, Quantita2, PrezzoCliente, PrezzoUnitario, PercSconto1, PercSconto2, PercSconto3, ScontoValore, Importo, ImportoIvato, CampagnaOmaggio, CampagnaSconto) " &
+               "VALUES (7, 71, 0, 1, 2, '1', '', 1, '', 22, 10, 0, 0.4, 0.4, 0, 0, 0, 0, 4, 4.88, '', '')")
+        ' The rows as the program stores them, with every field.
+        Valore("UPDATE DocumentiRighe SET CausaleSconto1 = '', CausaleSconto2 = '', CausaleSconto3 = '', TipoSconto1 = '', TipoSconto2 = '', TipoSconto3 = '', " &
+               "QtaMinCampagna = 0, PrendiXperY = 0, QtaVenditaXperY = 0, QtaOmaggioXperY = 0, DocRigaLegameXperY = 0, CodiceFornitore = ''")
+        Using d As New Dialoghi(DialogResult.Yes, DialogResult.No, DialogResult.No)
+            d.Quando(Of frmTipoDocumento)(Sub(f) Premi(f, Sub()
+                                                              Pulsante(f.LantaviaPulsantiera1, 3)
+                                                              Pulsante(f.LantaviaPulsantiera1, 1)
+                                                          End Sub))
+            Conferma(d)
+            d.Quando(Of frmDocumentiRighe)(Sub(f) Premi(f, Sub()
+                                                               Pulsante(f.LantaviaPulsantiera1, 3)
+                                                               Pulsante(f.LantaviaPulsantiera1, 1)
+                                                           End Sub))
+            Documenti(2)
+            Assert.Equal({"Cancellare la voce selezionata?", "Stampare ESTRATTO CONTO del Cliente?", "RISTAMPARE il documento?"}, d.Messaggi)
+        End Using
+        Assert.Equal(1, Convert.ToInt32(Valore("SELECT COUNT(*) FROM DocumentiTeste WHERE DocumentoTesta = 7")))
+        Assert.Equal(1, Convert.ToInt32(Valore("SELECT COUNT(*) FROM DocumentiRighe WHERE DocumentoTesta = 7")))
+    End Sub
+
     <Fact>
     Public Sub AnnullaDocumentoEChiudeLoSchermo()
         DocumentoSalvato()
@@ -360,6 +392,42 @@ Public Class VenditeTests
         Assert.Equal(35D, Convert.ToDecimal(Valore("SELECT QtaDisponibile FROM Progressivi WHERE Articolo = 3 AND Lotto = 'L261201'")))
     End Sub
 
+    ''' <summary>
+    ''' J18: the discount campaign PROINV (coffee -10 % from 6) goes with its code to a new row of
+    ''' 40 of customer 2, after his head discount (2,50 %, stored as shown), and not to a row of 2; a
+    ''' discount typed on the row wins over the campaign.
+    ''' </summary>
+    <Theory>
+    <InlineData("40", Nothing, 2.5, 10.0, "PROINV")>
+    <InlineData("2", Nothing, 2.5, 0.0, "")>
+    <InlineData("40", "5", 5.0, 0.0, "")>
+    Public Sub CampagnaScontoSullaNuovaRiga(ByVal Quantita As String, ByVal Digitato As String, ByVal Sconto1 As Double, ByVal Sconto2 As Double, ByVal Campagna As String)
+        Dim Mostrato As String = Nothing
+        Using d As New Dialoghi(DialogResult.No, DialogResult.No)
+            ' Tutti: coffee is not in the customer's assortment.
+            d.Quando(Of frmRicArticoli)(Sub(f) Premi(f, Sub()
+                                                            Pulsante(f.LantaviaPulsantiera1, 10)
+                                                            f.cRicerca.Text = "CAF250"
+                                                            f.btnCerca.PerformClick()
+                                                            Pulsante(f.LantaviaPulsantiera1, 1)
+                                                        End Sub))
+            d.Quando(Of frmQtaArticolo)(Sub(f)
+                                            f.cQuantita.Text = Quantita
+                                            Premi(f, Sub()
+                                                         If Digitato IsNot Nothing Then f.cPercSconto1.Text = Digitato
+                                                         Mostrato = f.cPercSconto1.Text.Trim
+                                                         f.cmdConferma.PerformClick()
+                                                     End Sub)
+                                        End Sub)
+            Conferma(d)
+            Documenti(2)
+        End Using
+        Dim r As DataRow = PacchettoSede.Riga("SELECT * FROM DocumentiRighe")
+        Assert.Equal({CDec(Sconto1), CDec(Sconto2)}, PacchettoSede.Numeri(r, "PercSconto1", "PercSconto2"))
+        Assert.Equal(CDec(Sconto1), Decimal.Parse(Mostrato))
+        Assert.Equal(Campagna, Convert.ToString(r("CampagnaSconto")).Trim)
+    End Sub
+
     <Fact>
     Public Sub RiordinoRigeneratoDalleQuantitaDaRiordinare()
         Valore("UPDATE Progressivi SET QtaRiordino = 6 WHERE Articolo = 2")
@@ -499,6 +567,24 @@ Public Class VenditeTests
         Assert.Equal("1No,2No", DaFare)
         Assert.Equal("2No", Dopo)
         Assert.Equal("1Sì", Fatti)
+    End Sub
+
+    ''' <summary>
+    ''' J20: a sale to customer 2 and a collection from customer 1, made outside the route screen,
+    ''' mark both visited on the route.
+    ''' </summary>
+    <Fact>
+    Public Sub VenditaEIncassoSegnanoVisitatoIlGiro()
+        Using d As New Dialoghi(DialogResult.No, DialogResult.No)
+            CercaCodice(d, "CAF250", "2")
+            Conferma(d)
+            Documenti(2)
+        End Using
+        Using d As New Dialoghi()
+            d.Quando(Of frmAccontoSaldo)(Sub(f) f.BeginInvoke(New Action(AddressOf f.cmdConferma.PerformClick)))
+            Assert.True(modDocumenti.GestioneINCASSO(Convert.ToInt32(Valore("SELECT MIN(Sospeso) FROM Sospesi WHERE Cliente = 1")), 1, "Bar Centrale", 0))
+        End Using
+        Assert.Equal(0, Convert.ToInt32(Valore("SELECT COUNT(*) FROM Giri WHERE Visitato = 0")))
     End Sub
 
     <Fact>
