@@ -1,4 +1,3 @@
-Imports System.ComponentModel
 Imports System.Reflection
 Imports Dorvalin
 
@@ -24,6 +23,8 @@ Public Class VenditeTests
         Directory.CreateDirectory(Stampanti)
         File.WriteAllText(Path.Combine(Stampanti, "AUTO.txt"), "")
         Environment.SetEnvironmentVariable("DORVALIN_BT_PRINTERS", Stampanti)
+        Environment.SetEnvironmentVariable("DORVALIN_SCANNER", Path.Combine(Stampanti, "Scanner.txt"))
+        Main.gScanner = False
         Main.gTipoStampa = Main.gSTAMPANTE.Custom_SPrint
         Main.gPortaCom = ":"
         Main.gCambiaStampante = False
@@ -67,6 +68,21 @@ Public Class VenditeTests
     Private Shared Sub Tocca(ByVal Griglia As DataGrid, ByVal Riga As Integer)
         Griglia.CurrentRowIndex = Riga
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Griglia, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>
+    ''' A read of the scanner (with Scanner on): the box is tapped, so its port opens, and Riga
+    ''' (symbology letter, space, code) is appended to the stand-in's file.
+    ''' </summary>
+    Private Shared Sub Leggi(ByVal Casella As LANTAVIATextBoxBC, ByVal Riga As String)
+        Casella.Focus()
+        File.AppendAllText(Environment.GetEnvironmentVariable("DORVALIN_SCANNER"), Riga & vbLf)
+    End Sub
+
+    ''' <summary>Esci of the article search once the read has given the document its row and no screen it opened is over it.</summary>
+    Private Shared Sub DopoLaLettura(ByVal f As frmRicArticoli)
+        Appena(Function() Main.gDS.Tables("DocumentiRighe").Rows.Count > 0 AndAlso Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal) Is f,
+               Sub() Pulsante(f.LantaviaPulsantiera1, 1))
     End Sub
 
     ''' <summary>The article search finds Codice by code and, with one match, opens its quantity.</summary>
@@ -315,6 +331,7 @@ Public Class VenditeTests
 
     <Fact>
     Public Sub RicercaArticoliPerDescrizioneEBarcode()
+        Main.gScanner = True
         Dim Descrizione As String = Nothing
         Using d As New Dialoghi(DialogResult.No, DialogResult.No)
             d.Quando(Of frmRicArticoli)(Sub(f) Premi(f, Sub()
@@ -322,20 +339,36 @@ Public Class VenditeTests
                                                             f.cRicerca.Text = "Biscotti"
                                                             f.btnCerca.PerformClick()
                                                             Descrizione = String.Join(",", CType(f.dgArticoli.DataSource, DataView).Cast(Of DataRowView).Select(Function(v) CStr(v("Codice")).Trim))
-                                                            ' A scanner read: the box takes the code and is left; back in it, the read is over.
-                                                            f.cRicerca.Codice = "8001234567906"
-                                                            f.cRicerca.BarcodeLetto = True
-                                                            GetType(Control).GetMethod("OnValidating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.cRicerca, {New CancelEventArgs})
-                                                            f.cRicerca.BarcodeLetto = False
-                                                            Pulsante(f.LantaviaPulsantiera1, 1)
+                                                            Leggi(f.cRicerca, "A 8001234567906")
+                                                            DopoLaLettura(f)
                                                         End Sub))
             Quantita1(d, "4")
             Conferma(d)
             Documenti(2)
         End Using
+        Main.gScanner = False
         Assert.Equal("BISC01,CAF250", Descrizione)
         Dim r As DataRow = PacchettoSede.Riga("SELECT * FROM DocumentiRighe")
         Assert.Equal({1D, 4D}, PacchettoSede.Numeri(r, "Articolo", "Quantita1"))
+    End Sub
+
+    ''' <summary>A GS1-128 read (GTIN and lot) finds the biscuits by their barcode and picks the lot.</summary>
+    <Fact>
+    Public Sub LetturaGS1ConLottoScegliIlLotto()
+        Main.gScanner = True
+        Main.gGestioneLotti = 1
+        Using d As New Dialoghi(DialogResult.No, DialogResult.No)
+            d.Quando(Of frmRicArticoli)(Sub(f) Premi(f, Sub()
+                                                            Leggi(f.cRicerca, "W 010800555500001110L261201")
+                                                            DopoLaLettura(f)
+                                                        End Sub))
+            Quantita1(d, "5")
+            Conferma(d)
+            Documenti(2)
+        End Using
+        Main.gGestioneLotti = 0
+        Main.gScanner = False
+        Assert.Equal({"3", "L261201"}, PacchettoSede.Testi(PacchettoSede.Riga("SELECT * FROM DocumentiRighe"), "Articolo", "Lotto"))
     End Sub
 
     <Fact>
