@@ -134,6 +134,17 @@ Public Class ClientiTests
         Assert.Equal({"001002;001002", "gazz;Magazzino Bianchi"}, Visti)
     End Sub
 
+    ''' <summary>A new customer's data but the name: address, VAT number, phone and price list.</summary>
+    Private Shared Sub Anagrafica(ByVal f As frmClienteMod)
+        f.cInidirizzo.Text = "Via Verdi 3"
+        f.cCAP.Text = "38062"
+        f.cComune.Text = "Arco"
+        f.cProvincia.Text = "TN"
+        f.cCFPartitaIva.Text = "01234567897"
+        f.cTelefono1.Text = "0464 555123"
+        f.cmbLISTINO.SelectedIndex = 1
+    End Sub
+
     <Fact>
     Public Sub NuovoClienteInseritoEScelto()
         Sede()
@@ -142,13 +153,7 @@ Public Class ClientiTests
             Pronta(Of frmClienteMod)(d, Function(f) f.Enabled AndAlso f.cmbLISTINO.Items.Count > 0,
                                      Sub(f)
                                          f.cRagioneSociale1.Text = "Trattoria Al Ponte"
-                                         f.cInidirizzo.Text = "Via Verdi 3"
-                                         f.cCAP.Text = "38062"
-                                         f.cComune.Text = "Arco"
-                                         f.cProvincia.Text = "TN"
-                                         f.cCFPartitaIva.Text = "01234567897"
-                                         f.cTelefono1.Text = "0464 555123"
-                                         f.cmbLISTINO.SelectedIndex = 1
+                                         Anagrafica(f)
                                          f.LantaviaPulsantiera1.btnDue.PerformClick()
                                      End Sub)
             Clienti(d, Sub(f)
@@ -177,13 +182,7 @@ Public Class ClientiTests
         Using d As New Dialoghi(DialogResult.OK, DialogResult.Yes)
             Pronta(Of frmClienteMod)(d, Function(f) f.Enabled AndAlso f.cmbLISTINO.Items.Count > 0,
                                      Sub(f)
-                                         f.cInidirizzo.Text = "Via Verdi 3"
-                                         f.cCAP.Text = "38062"
-                                         f.cComune.Text = "Arco"
-                                         f.cProvincia.Text = "TN"
-                                         f.cCFPartitaIva.Text = "01234567897"
-                                         f.cTelefono1.Text = "0464 555123"
-                                         f.cmbLISTINO.SelectedIndex = 1
+                                         Anagrafica(f)
                                          f.LantaviaPulsantiera1.btnDue.PerformClick()
                                          Barra = f.LantaviaPulsantiera1.btnUno.Enabled AndAlso f.LantaviaPulsantiera1.btnDue.Enabled
                                          f.cRagioneSociale1.Text = "Trattoria Al Ponte"
