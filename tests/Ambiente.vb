@@ -7,16 +7,23 @@ Imports Dorvalin
 ''' shipped TabelleDB.xml.
 ''' </summary>
 Public Module Ambiente
-    Private Avviato As Boolean
+    ''' <summary>Main's settings (values, strings, arrays) as the start left them.</summary>
+    Private Avvio As Dictionary(Of FieldInfo, Object)
 
-    ''' <summary>Also finalizes the garbage of earlier tests while this thread waits (see tests/run.sh).</summary>
+    ''' <summary>
+    ''' Starts each test on the settings of the start, whatever an earlier test changed, then a new
+    ''' database. Also finalizes the garbage of earlier tests while this thread waits (see tests/run.sh).
+    ''' </summary>
     Public Sub NuovoDatabase()
         GC.Collect() : GC.WaitForPendingFinalizers()
         Using d As New Dialoghi()
-            If Not Avviato Then
+            If Avvio Is Nothing Then
                 GetType(Main).GetMethod("AttivazioneAmbiente", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
-                Avviato = True
+                Avvio = GetType(Main).GetFields(BindingFlags.Public Or BindingFlags.Static).Where(Function(c) Not c.IsLiteral AndAlso Not c.IsInitOnly AndAlso (c.FieldType.IsValueType OrElse c.FieldType.IsArray OrElse c.FieldType Is GetType(String))).ToDictionary(Function(c) c, Function(c) Copia(c.GetValue(Nothing)))
             End If
+            For Each c As KeyValuePair(Of FieldInfo, Object) In Avvio
+                c.Key.SetValue(Nothing, Copia(c.Value))
+            Next
             Dialoghi.FermaMenu()
             Main.Cancella_DATABASE()
             Assert.True(Main.Ricrea_DATABASE(), String.Join(" | ", d.Messaggi))
@@ -26,6 +33,10 @@ Public Module Ambiente
             Assert.Empty(d.Messaggi)
         End Using
     End Sub
+
+    Private Function Copia(ByVal Valore As Object) As Object
+        Return If(TypeOf Valore Is Array, DirectCast(Valore, Array).Clone, Valore)
+    End Function
 
     ''' <summary>
     ''' Runs Azione once Pronto holds, as a person acts once the screen has loaded: not while a

@@ -81,8 +81,7 @@ Public Class VenditeTests
 
     ''' <summary>Esci of the article search once the read has given the document its row and no screen it opened is over it.</summary>
     Private Shared Sub DopoLaLettura(ByVal f As frmRicArticoli)
-        Appena(Function() Main.gDS.Tables("DocumentiRighe").Rows.Count > 0 AndAlso Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal) Is f,
-               Sub() Pulsante(f.LantaviaPulsantiera1, 1))
+        Appena(Function() Main.gDS.Tables("DocumentiRighe").Rows.Count > 0, Sub() Premi(f, Sub() Pulsante(f.LantaviaPulsantiera1, 1)))
     End Sub
 
     ''' <summary>The article search finds Codice by code and, with one match, opens its quantity.</summary>
@@ -615,6 +614,8 @@ Public Class VenditeTests
         End Using
         Using d As New Dialoghi()
             d.Quando(Of frmAccontoSaldo)(Sub(f) f.BeginInvoke(New Action(AddressOf f.cmdConferma.PerformClick)))
+            ' A single collection, as frmSospesi.IncassoSospeso makes it.
+            Main.gIncassoTotDettPartite = False
             Assert.True(modDocumenti.GestioneINCASSO(Convert.ToInt32(Valore("SELECT MIN(Sospeso) FROM Sospesi WHERE Cliente = 1")), 1, "Bar Centrale", 0))
         End Using
         Assert.Equal(0, Convert.ToInt32(Valore("SELECT COUNT(*) FROM Giri WHERE Visitato = 0")))
