@@ -76,7 +76,6 @@ Public Class DocumentiTests
         Assert.Equal(0, Main.gDS.Tables("DocumentiRighe").Rows.Count)
         modDocumenti.LoadDocumentiCliente(5, 3, "")
         Assert.Equal(0.25D, Main.gDS.Tables("DocumentiRighe").Rows(0)("PercSconto1"))
-        Main.gSconto1aValore = 0
     End Sub
 
     ''' <summary>

@@ -170,22 +170,18 @@ Public Class MagazzinoTests
         Main.EseguiSQL("INSERT INTO DocumentiRighe (DocumentoTesta, DocumentoRiga, Annullato, Agente, NumeroRiga, TipoRiga, Articolo, Lotto, Quantita1) VALUES (1, 1, 0, 1, 1, '1', 1, '', 6)")
         Main.gGestioneBollaXE = Main.gBollaXE.INTEGRATIVA
         Dim Righe As Integer = -1
-        Try
-            Using d As New Dialoghi()
-                d.Quando(Of frmDocumentiRighe)(Sub(f)
-                                                   Righe = f.dgDocumentiRighe.BindingContext(f.dgDocumentiRighe.DataSource).Count
-                                                   f.BeginInvoke(New MethodInvoker(AddressOf f.LantaviaPulsantiera1.btnUno.PerformClick))
-                                               End Sub)
-                Menu(d, 1, 1)
-                Assert.Empty(d.Messaggi)
-            End Using
-            Assert.Equal(1, Righe)
-            Assert.Equal(1, CInt(Main.EseguiSQL("SELECT COUNT(*) FROM DocumentiTeste WHERE TipoDocumento = 'X'")))
-            Assert.Equal(8D, CDec(Main.EseguiSQL("SELECT R.Quantita1 FROM DocumentiRighe R INNER JOIN DocumentiTeste T ON T.DocumentoTesta = R.DocumentoTesta WHERE T.TipoDocumento = 'X' AND R.Articolo = 1")))
-            Assert.False(modDocumenti.Check_GestioneBollaXE(False))
-        Finally
-            Main.gGestioneBollaXE = Main.gBollaXE.NO
-        End Try
+        Using d As New Dialoghi()
+            d.Quando(Of frmDocumentiRighe)(Sub(f)
+                                               Righe = f.dgDocumentiRighe.BindingContext(f.dgDocumentiRighe.DataSource).Count
+                                               f.BeginInvoke(New MethodInvoker(AddressOf f.LantaviaPulsantiera1.btnUno.PerformClick))
+                                           End Sub)
+            Menu(d, 1, 1)
+            Assert.Empty(d.Messaggi)
+        End Using
+        Assert.Equal(1, Righe)
+        Assert.Equal(1, CInt(Main.EseguiSQL("SELECT COUNT(*) FROM DocumentiTeste WHERE TipoDocumento = 'X'")))
+        Assert.Equal(8D, CDec(Main.EseguiSQL("SELECT R.Quantita1 FROM DocumentiRighe R INNER JOIN DocumentiTeste T ON T.DocumentoTesta = R.DocumentoTesta WHERE T.TipoDocumento = 'X' AND R.Articolo = 1")))
+        Assert.False(modDocumenti.Check_GestioneBollaXE(False))
     End Sub
 
     ''' <summary>
@@ -204,25 +200,21 @@ Public Class MagazzinoTests
         Main.EseguiSQL("INSERT INTO DocumentiRighe (DocumentoTesta, DocumentoRiga, Annullato, Agente, NumeroRiga, TipoRiga, Articolo, Lotto, Quantita1) VALUES (3, 1, 0, 1, 1, '1', 2, '', 9)")
         Dim Doc As Integer = modDocumenti.Genera_PrimaBollaXE()
         Main.gGestioneBollaXE = Gestione
-        Try
-            ' No answers left for a failed print too, so it ends instead of being reprinted again and again.
-            Using d As New Dialoghi(DialogResult.Yes, DialogResult.No, DialogResult.No, DialogResult.No)
-                Stampa(d)
-                Menu(d, 1, 2)
-                Assert.Equal({"Stampare BOLLA XE?", "RISTAMPARE il documento?"}, d.Messaggi)
-            End Using
-            Assert.Equal(Doc, Main.gBollaXEIniziale)
-            Assert.Equal(Doc, Main.gUltimaBollaXE)
-            Assert.Contains("BollaXEIniziale=" & Doc, File.ReadAllText(Main.gFileFlags))
-            Dim Testo As String = Carta()
-            Assert.Matches("(?m)^BOLLA XE N\. \d+/", Testo)
-            Assert.Matches("(?m)^CAF250 +Caffè macinato 250 g", Testo)
-            Assert.Matches("(?m)^ +12 PZ ", Testo)
-            Assert.True(CBool(Main.EseguiSQL("SELECT Stampato FROM DocumentiTeste WHERE DocumentoTesta = " & Doc)))
-            Assert.True(modDocumenti.Check_GestioneBollaXE(False))
-        Finally
-            Main.gGestioneBollaXE = Main.gBollaXE.NO
-        End Try
+        ' No answers left for a failed print too, so it ends instead of being reprinted again and again.
+        Using d As New Dialoghi(DialogResult.Yes, DialogResult.No, DialogResult.No, DialogResult.No)
+            Stampa(d)
+            Menu(d, 1, 2)
+            Assert.Equal({"Stampare BOLLA XE?", "RISTAMPARE il documento?"}, d.Messaggi)
+        End Using
+        Assert.Equal(Doc, Main.gBollaXEIniziale)
+        Assert.Equal(Doc, Main.gUltimaBollaXE)
+        Assert.Contains("BollaXEIniziale=" & Doc, File.ReadAllText(Main.gFileFlags))
+        Dim Testo As String = Carta()
+        Assert.Matches("(?m)^BOLLA XE N\. \d+/", Testo)
+        Assert.Matches("(?m)^CAF250 +Caffè macinato 250 g", Testo)
+        Assert.Matches("(?m)^ +12 PZ ", Testo)
+        Assert.True(CBool(Main.EseguiSQL("SELECT Stampato FROM DocumentiTeste WHERE DocumentoTesta = " & Doc)))
+        Assert.True(modDocumenti.Check_GestioneBollaXE(False))
     End Sub
 
     ''' <summary>

@@ -174,21 +174,16 @@ Public Class ScambioTests
         Main.EseguiSQL("INSERT INTO Incassi (Agente, Incasso, Annullato, Cliente, TipoDocumento, AnnoDocumento, NumeratoreDocumento, NumeroDocumento, DataDocumento, TipoScaduto, Importo, ClienteRiferimento, DataIncasso, DocumentoTestaStampa, RifSospeso, Stampato, SiglaDocumento, Divisore, ImportoOriginale, InHost, ImportoCommissione, ImportoTicket) " &
                        "VALUES (1, 1, 0, 1, 'F', '2026', 'VE', '105', '20261015', '2', 125.50, '0', '20261214 11:05:00', -1, 1, 0, 'FT', 0, 125.50, 0, 0, 0)")
         Main.Aggiorna_Flags(Main.AggiornaFlags.Fine_Giorno, False)
-        Dim Obbligatoria As Boolean = Main.gStampeRiepilogo(0).Obbligatoria
         Main.gStampeRiepilogo(0).Obbligatoria = True
-        Try
-            Using d As New Dialoghi(DialogResult.Yes)
-                Menu(1)
-                Assert.Equal("Effettuare le STAMPE di RIEPILOGO!", d.Messaggi.Last)
-            End Using
-            Using d As New Dialoghi(DialogResult.Yes)
-                Invio(d)
-                Menu(2)
-                Assert.Single(d.Messaggi)
-            End Using
-        Finally
-            Main.gStampeRiepilogo(0).Obbligatoria = Obbligatoria
-        End Try
+        Using d As New Dialoghi(DialogResult.Yes)
+            Menu(1)
+            Assert.Equal("Effettuare le STAMPE di RIEPILOGO!", d.Messaggi.Last)
+        End Using
+        Using d As New Dialoghi(DialogResult.Yes)
+            Invio(d)
+            Menu(2)
+            Assert.Single(d.Messaggi)
+        End Using
         Inviato()
         Assert.Equal({"PARI2.001", "PATE2.001"}, Contenuto(Path.Combine(CartellaFTP, "AP001.xip")))
         Assert.Equal(0, Conta("SELECT COUNT(*) FROM DocumentiTeste WHERE InHost = 0"))
@@ -204,17 +199,12 @@ Public Class ScambioTests
     Public Sub J35_InviaRiordino_SulCanaleDelRiordino()
         Documento(1, "F")
         Documento(2, "C")
-        Dim Canale As Main.gConnType = Main.gTipoTXRiordino
         Main.gTipoTXRiordino = Main.gConnType.RADIO_NetShare
-        Try
-            Using d As New Dialoghi(DialogResult.Yes)
-                Invio(d)
-                Menu(3)
-                Assert.Equal({"Trasmettere il Riordino Merce?"}, d.Messaggi)
-            End Using
-        Finally
-            Main.gTipoTXRiordino = Canale
-        End Try
+        Using d As New Dialoghi(DialogResult.Yes)
+            Invio(d)
+            Menu(3)
+            Assert.Equal({"Trasmettere il Riordino Merce?"}, d.Messaggi)
+        End Using
         Inviato()
         Assert.Equal({"PARI2.001", "PATE2.001"}, Contenuto(Path.Combine(Condivisa, "APR001.xip")))
         Assert.Equal("C ", Assert.Single(File.ReadAllLines(Path.Combine(Estratti, "PATE2.001"))).Substring(22, 2))

@@ -150,20 +150,15 @@ Public Class TrasferimentoTests
     ''' </summary>
     <Fact>
     Public Sub LoginRifiutatoDalServer()
-        Dim Password As String = Main.gPasswordFTPInterno
         File.WriteAllText(Export, "AP")
         File.WriteAllText(Path.Combine(Main.gImportPath, "PAART.001"), "x")
         Main.gPasswordFTPInterno = "sbagliata"
-        Try
-            Using d As New Dialoghi()
-                Dim Righe As String = Trasferisci(d, Main.gTipoCOM.TRASMISSIONE, Main.gConnType.ActiveSync)
-                Assert.Single(d.Messaggi)
-                Assert.StartsWith("Errore generico durante il trasferimento dei dati!" & vbCrLf & "Exception: 530", d.Messaggi(0))
-                Assert.Contains("Scarico dati verso sede:  NON riuscito", Righe)
-            End Using
-        Finally
-            Main.gPasswordFTPInterno = Password
-        End Try
+        Using d As New Dialoghi()
+            Dim Righe As String = Trasferisci(d, Main.gTipoCOM.TRASMISSIONE, Main.gConnType.ActiveSync)
+            Assert.Single(d.Messaggi)
+            Assert.StartsWith("Errore generico durante il trasferimento dei dati!" & vbCrLf & "Exception: 530", d.Messaggi(0))
+            Assert.Contains("Scarico dati verso sede:  NON riuscito", Righe)
+        End Using
         Assert.True(File.Exists(Export))
         Assert.Empty(Directory.GetFiles(Main.gImportPath))
         Assert.Empty(Directory.GetFiles(CartellaFTP))

@@ -24,7 +24,6 @@ Public Class VenditeTests
         File.WriteAllText(Path.Combine(Stampanti, "AUTO.txt"), "")
         Environment.SetEnvironmentVariable("DORVALIN_BT_PRINTERS", Stampanti)
         Environment.SetEnvironmentVariable("DORVALIN_SCANNER", Path.Combine(Stampanti, "Scanner.txt"))
-        Main.gScanner = False
         Main.gTipoStampa = Main.gSTAMPANTE.Custom_SPrint
         Main.gPortaCom = ":"
         Main.gCambiaStampante = False
@@ -345,7 +344,6 @@ Public Class VenditeTests
             Conferma(d)
             Documenti(2)
         End Using
-        Main.gScanner = False
         Assert.Equal("BISC01,CAF250", Descrizione)
         Dim r As DataRow = PacchettoSede.Riga("SELECT * FROM DocumentiRighe")
         Assert.Equal({1D, 4D}, PacchettoSede.Numeri(r, "Articolo", "Quantita1"))
@@ -365,8 +363,6 @@ Public Class VenditeTests
             Conferma(d)
             Documenti(2)
         End Using
-        Main.gGestioneLotti = 0
-        Main.gScanner = False
         Assert.Equal({"3", "L261201"}, PacchettoSede.Testi(PacchettoSede.Riga("SELECT * FROM DocumentiRighe"), "Articolo", "Lotto"))
     End Sub
 
