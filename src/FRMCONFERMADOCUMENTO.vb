@@ -239,7 +239,7 @@ Public Class frmConfermaDocumento
                 gRisposta = Windows.Forms.DialogResult.No
                 ' On overflow the cash box is reset to the largest allowed amount and the ticket
                 ' is cleared.
-                Me.cImporto.Text = (TotSospesi() + CDec(pTotDoc) - gImportoCommissione).ToString("N2")
+                Me.cImporto.Text = (TotSospesi() + CDec(pTotDoc)).ToString("N2")
                 Me.cImportoTicket.Text = "0,00"
                 Me.cbTicket.Checked = False
                 Me.cImporto.SelectAll()
@@ -343,8 +343,10 @@ Public Class frmConfermaDocumento
     End Sub
 
     Private Sub MI3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MI3.Click
-        Dim e2 As New System.EventArgs
-        cmdRielabora_Click(sender, e2)
+        If Me.cmdRielabora.Enabled Then
+            Dim e2 As New System.EventArgs
+            cmdRielabora_Click(sender, e2)
+        End If
     End Sub
 
     ''' <summary>
