@@ -52,7 +52,7 @@ Partial Class LANTAVIAGriglia
         '
         'btnAvanti
         '
-        Me.btnAvanti.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnAvanti.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnAvanti.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Bold)
         Me.btnAvanti.Location = New System.Drawing.Point(165, 115)
         Me.btnAvanti.Name = "btnAvanti"
@@ -62,7 +62,7 @@ Partial Class LANTAVIAGriglia
         '
         'btnIndietro
         '
-        Me.btnIndietro.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnIndietro.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.btnIndietro.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Bold)
         Me.btnIndietro.Location = New System.Drawing.Point(0, 115)
         Me.btnIndietro.Name = "btnIndietro"
