@@ -70,8 +70,8 @@ Public Class LANTAVIAGriglia
             ' -------------------------------------------
             ' Preparazione immagini
             ' -------------------------------------------
-            Dim mImagePath As String
-            Dim mImagePathSu As String
+            Dim mImagePath As String = String.Empty
+            Dim mImagePathSu As String = String.Empty
             Dim mImageNamePathSu As String
             Dim mImageNamePathGiu As String
 
