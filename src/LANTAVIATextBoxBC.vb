@@ -170,6 +170,7 @@ Public Class LANTAVIATextBoxBC
         Public DataValidita As Date = Date.Parse("01/01/1900")
         Public QuantitaVariabile As Decimal = 0
         Public PesoNetto As Decimal = 0
+        Public PesoLordo As Decimal = 0
         Public LunghezzaMetri As Decimal = 0
         Public Superficie As Decimal = 0
         Public Volume As Decimal = 0
@@ -269,11 +270,11 @@ Public Class LANTAVIATextBoxBC
             End If
             ' Data scadenza
             If mBarcode.StartsWith("15") Then
-                ' When the expiry is all that is left, the parts are passed in scanned order
-                ' (YY/MM/DD), and mBarcode is neither shortened nor decoded further.
+                ' When the expiry is all that is left, mBarcode is neither shortened nor decoded
+                ' further.
                 If mBarcode.Length = 8 Then
                     'Controllo della data, diversa da formato standard "00/00/15" MM/DD/YY
-                    DataScadenza = Date.Parse(mBarcode.Substring(2, 2) & "/" & mBarcode.Substring(4, 2) & "/" & mBarcode.Substring(6, 2))
+                    DataScadenza = Date.Parse(mBarcode.Substring(6, 2) & "/" & mBarcode.Substring(4, 2) & "/" & mBarcode.Substring(2, 2))
                 ElseIf mBarcode.Length >= 8 Then
                     DataScadenza = Date.Parse(mBarcode.Substring(6, 2) & "/" & mBarcode.Substring(4, 2) & "/" & mBarcode.Substring(2, 2))
                     mBarcode = mBarcode.Remove(0, 8)
@@ -356,16 +357,17 @@ Public Class LANTAVIATextBoxBC
                     Exit Sub
                 End If
             End If
-            'Peso Netto Libbre
+            'Peso Lordo Chilogrammi
             If mBarcode.StartsWith("330") Then
-                ' The pound weight goes into the same PesoNetto as the kilogram weight, with no
-                ' conversion.
+                ' The gross weight is kept apart in PesoLordo; it stands for the net weight
+                ' only when no 310x was read.
                 Dim StrInt As String = ""
                 Dim Div As Integer = 0
                 If mBarcode.Length >= 10 Then
                     Div = Convert.ToInt32(System.Math.Pow(10, Convert.ToDouble(mBarcode.Substring(3, 1))))
                     StrInt = mBarcode.Substring(4, 6)
-                    PesoNetto = Convert.ToDecimal(StrInt) / Div
+                    PesoLordo = Convert.ToDecimal(StrInt) / Div
+                    If PesoNetto = 0 Then PesoNetto = PesoLordo
                     mBarcode = mBarcode.Remove(0, 10)
                     DecodificaGSI128()
                 Else
