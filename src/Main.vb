@@ -750,7 +750,9 @@ Module Main
                 'DISPOSE DI TUTTE LE MASCHERE
                 Call formsDispose()
 
-                RegisterHKeys.UnRegisterRecordKey(msgWindow.Hwnd)
+                If Not msgWindow Is Nothing Then
+                    RegisterHKeys.UnRegisterRecordKey(msgWindow.Hwnd)
+                End If
 
                 If Not blnNormal Then
                     Call WarmBoot()
@@ -1129,10 +1131,10 @@ Module Main
                                     CStr(gNumeroCopie)
             Dim Chiave As String = "TipoDocumento" & gTipoDocumento(ix).Sigla
             Dim TipiDoc As String = INIFile.GetValue("SetUp", Chiave, DvrVal, )
-            ' A stored value shorter than 8 characters is completed with the tail of the default
+            ' A stored value shorter than 9 characters is completed with the tail of the default
             ' string and saved back. Example: a stored "10" becomes "10" & "10S1100" =
             ' "1010S1100".
-            If TipiDoc.Length < 8 Then TipiDoc = INIFile.SetStringValue("SetUp", Chiave, TipiDoc & DvrVal.Substring(TipiDoc.Length()))
+            If TipiDoc.Length < 9 Then TipiDoc = INIFile.SetStringValue("SetUp", Chiave, TipiDoc & DvrVal.Substring(TipiDoc.Length()))
             gTipoDocumento(ix).Abilitato = (TipiDoc.Substring(0, 1) <> "0")
             gTipoDocumento(ix).GestionePagamenti = (TipiDoc.Substring(1, 1) <> "0")
             gTipoDocumento(ix).DocumentoDiDefault = (TipiDoc.Substring(2, 1) <> "0")

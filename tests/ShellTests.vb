@@ -381,6 +381,28 @@ Public Class ShellTests
     End Sub
 
     ''' <summary>
+    ''' J11: a document type's key of an older INI, without the copy count, is completed from the
+    ''' default and read.
+    ''' </summary>
+    <Fact>
+    Public Sub J11_TipoDocumentoDiUnIniSenzaNumeroCopie()
+        Ambiente.NuovoDatabase()
+        Dim Ini As String = File.ReadAllText(Main.gFileIni)
+        Dim Chiave As String = "TipoDocumento" & Main.gTipoDocumento(0).Sigla
+        Try
+            Dim Vecchio As New clINIFile(Main.gFileIni)
+            Vecchio.SetStringValue("SetUp", Chiave, "10000000")
+            Vecchio.Update()
+            Main.LeggiParametriFileINI()
+            Assert.Equal("10000000" & Main.gNumeroCopie, New clINIFile(Main.gFileIni).GetValue("SetUp", Chiave, ""))
+            Assert.False(Main.gTipoDocumento(0).GestionePagamenti)
+        Finally
+            File.WriteAllText(Main.gFileIni, Ini)
+            Main.LeggiParametriFileINI()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' J11a: the Flags tab shows the date of the last document; DUD and Yes clear it, in the flags
     ''' file too.
     ''' </summary>
