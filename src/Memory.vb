@@ -59,7 +59,7 @@ Class Memory
     ''' pointer until the result is checked.
     ''' </summary>
     <DllImport("coredll.dll", SetLastError:=True)> _
-    Friend Shared Function LocalReAlloc(ByVal hMem As IntPtr, ByVal uBytes As Long, ByVal fuFlags As Long) As IntPtr
+    Friend Shared Function LocalReAlloc(ByVal hMem As IntPtr, ByVal uBytes As Integer, ByVal fuFlags As Integer) As IntPtr
     End Function
 
 End Class
