@@ -35,7 +35,7 @@ Module ModuloFTP
     Public Const FTP_TRANSFER_TYPE_BINARY As UInteger = 2
 
     <DllImport("wininet.dll", EntryPoint:="InternetGetLastResponseInfo", CharSet:=CharSet.Auto)>
-    Public Sub InternetGetLastResponseInfo(ByRef ulError As UInteger, <MarshalAs(UnmanagedType.LPTStr)> ByVal strBuffer As String, ByVal ulBufferLength As UInteger)
+    Public Sub InternetGetLastResponseInfo(ByRef ulError As UInteger, <MarshalAs(UnmanagedType.LPTStr)> ByVal strBuffer As String, ByRef ulBufferLength As UInteger)
     End Sub
 
     ''' <summary>
