@@ -75,7 +75,7 @@ Partial Module Stampe
                     sTemp = sWrite(ChkNull(ds.Tables("RiepilogoTOTPE").Rows(i).Item("TotPeso"), 0D), "N", 8, "####0.000")
                     rigastampa = rigastampa.Replace("&TPES", sTemp)
                     ' Accumula Totale Peso
-                    wTPES = wTPES + CDec(ds.Tables("RiepilogoTOTPE").Rows(i).Item("TotPeso"))
+                    wTPES = wTPES + CDec(ChkNull(ds.Tables("RiepilogoTOTPE").Rows(i).Item("TotPeso"), 0D))
 
                     ' Each row ends with one space and CRLF after the template's outer blanks are
                     ' trimmed.
@@ -134,8 +134,8 @@ Partial Module Stampe
         Try
 
             Dim rigastampa, sTemp, sSelect As String
-            Dim wValIncasso As Single
-            Dim wImportoIncasso As Single
+            Dim wValIncasso As Decimal
+            Dim wImportoIncasso As Decimal
             Dim i, ii, iii As Integer
 
             ' Creazione della Select
@@ -156,8 +156,8 @@ Partial Module Stampe
 
             LoadData.LoadDSTable(ds, sSelect, "IncassoDOCUMENTI")
 
-            Dim v_TotaleValIncasso As Single = 0
-            Dim v_TotaleImportoIncasso As Single = 0
+            Dim v_TotaleValIncasso As Decimal = 0
+            Dim v_TotaleImportoIncasso As Decimal = 0
 
             ' ----------------------------------------------------------------------------
             ' Compilazione automatica
@@ -183,6 +183,7 @@ Partial Module Stampe
             If ds.Tables.Contains("IncassoDOCUMENTI") AndAlso ds.Tables("IncassoDOCUMENTI").Rows.Count > 0 Then
                 For i = 0 To ds.Tables("IncassoDOCUMENTI").Rows.Count - 1
                     rigastampa = Trim(pLayoutCORPO)
+                    If rigastampa.IndexOf("&DPRE") >= rigastampa.IndexOf("&NDOC") Then rigastampa = rigastampa.Replace("/", "")
                     'Codice
                     sTemp = ChkNull(ds.Tables("IncassoDOCUMENTI").Rows(i).Item("Codice"))
                     sTemp = sTemp.PadRight(15).Substring(0, 15)
@@ -236,11 +237,9 @@ Partial Module Stampe
                         rigastampa = rigastampa.Replace("&NDOC", sTemp)
                     Else
                         rigastampa = rigastampa.Replace("&DPRE", "")
-                        ' Every "/" already in the row is removed here, including any inside the
-                        ' names and addresses filled above. This must come before &NDOC is written
-                        ' so the slash added below survives. &DDOC is filled later, so the date's
-                        ' slashes also survive.
-                        rigastampa = rigastampa.Replace("/", "")
+                        ' The template's "/" was removed when the row was started, before the
+                        ' names and addresses were filled, so the slash added below survives.
+                        ' &DDOC is filled later, so the date's slashes also survive.
                         ' Number first, then series, trimmed and joined by one slash. For example,
                         ' number "125" and series "A" give "125/A", written into an 18-wide field.
                         sTemp = Trim(ChkNull(ds.Tables("IncassoDOCUMENTI").Rows(i).Item("NumeroDocumento"), "")) &
@@ -252,12 +251,12 @@ Partial Module Stampe
                     sTemp = sWrite(ChkNull(ds.Tables("IncassoDOCUMENTI").Rows(i).Item("DataDocumento"), ""), "A", 10)
                     rigastampa = rigastampa.Replace("&DDOC", sTemp)
                     ' Valore Documento
-                    wValIncasso = Convert.ToSingle(ChkNull(ds.Tables("IncassoDOCUMENTI").Rows(i).Item("TotaleLordoDocumento"), 0D))
+                    wValIncasso = Convert.ToDecimal(ChkNull(ds.Tables("IncassoDOCUMENTI").Rows(i).Item("TotaleLordoDocumento"), 0D))
                     ' Two decimals, so 1234.5 prints as "1234.50".
                     sTemp = sWrite(wValIncasso, "N", 8, "####0.00")
                     rigastampa = rigastampa.Replace("&DVAL", sTemp)
                     ' Importo Incasso
-                    wImportoIncasso = Convert.ToSingle(ChkNull(ds.Tables("IncassoDOCUMENTI").Rows(i).Item("Importo"), 0D))
+                    wImportoIncasso = Convert.ToDecimal(ChkNull(ds.Tables("IncassoDOCUMENTI").Rows(i).Item("Importo"), 0D))
                     sTemp = sWrite(wImportoIncasso, "N", 8, "####0.00")
                     rigastampa = rigastampa.Replace("&INCA", sTemp)
 
@@ -328,11 +327,11 @@ Partial Module Stampe
         Try
 
             Dim rigastampa, sTemp, sSelect As String
-            Dim wValIncasso, wImportoIncasso As Single
+            Dim wValIncasso, wImportoIncasso As Decimal
             Dim i, ii, iii As Integer
 
-            Dim v_TotaleValIncasso As Single = 0
-            Dim v_TotaleImportoIncasso As Single = 0
+            Dim v_TotaleValIncasso As Decimal = 0
+            Dim v_TotaleImportoIncasso As Decimal = 0
 
             ' Creazione della Select
             Dim WHERECOND As String = sql_SoloDocVendita("D.TipoDocumento")
@@ -373,6 +372,7 @@ Partial Module Stampe
             If ds.Tables.Contains("DocNonINCASSATI") AndAlso ds.Tables("DocNonINCASSATI").Rows.Count > 0 Then
                 For i = 0 To ds.Tables("DocNonINCASSATI").Rows.Count - 1
                     rigastampa = Trim(pLayoutCORPO)
+                    If rigastampa.IndexOf("&DPRE") >= rigastampa.IndexOf("&NDOC") Then rigastampa = rigastampa.Replace("/", "")
                     'Codice
                     sTemp = ChkNull(ds.Tables("DocNonINCASSATI").Rows(i).Item("Codice"))
                     sTemp = sTemp.PadRight(15).Substring(0, 15)
@@ -418,7 +418,6 @@ Partial Module Stampe
                         rigastampa = rigastampa.Replace("&NDOC", sTemp)
                     Else
                         rigastampa = rigastampa.Replace("&DPRE", "")
-                        rigastampa = rigastampa.Replace("/", "")
                         sTemp = Trim(ChkNull(ds.Tables("DocNonINCASSATI").Rows(i).Item("NumeroDocumento"), "")) &
                                 "/" & Trim(ChkNull(ds.Tables("DocNonINCASSATI").Rows(i).Item("NumeratoreDocumento"), ""))
                         sTemp = sWrite(sTemp, "A", 18)
@@ -428,11 +427,11 @@ Partial Module Stampe
                     sTemp = sWrite(ChkNull(ds.Tables("DocNonINCASSATI").Rows(i).Item("DataDocumento"), ""), "A", 10)
                     rigastampa = rigastampa.Replace("&DDOC", sTemp)
                     ' Valore Documento
-                    wValIncasso = Convert.ToSingle(ChkNull(ds.Tables("DocNonINCASSATI").Rows(i).Item("TotaleLordoDocumento"), 0D))
+                    wValIncasso = Convert.ToDecimal(ChkNull(ds.Tables("DocNonINCASSATI").Rows(i).Item("TotaleLordoDocumento"), 0D))
                     sTemp = sWrite(wValIncasso, "N", 8, "####0.00")
                     rigastampa = rigastampa.Replace("&DVAL", sTemp)
                     ' Importo Incasso
-                    wImportoIncasso = Convert.ToSingle(ChkNull(ds.Tables("DocNonINCASSATI").Rows(i).Item("Importo"), 0D))
+                    wImportoIncasso = Convert.ToDecimal(ChkNull(ds.Tables("DocNonINCASSATI").Rows(i).Item("Importo"), 0D))
                     sTemp = sWrite(wImportoIncasso, "N", 8, "####0.00")
                     rigastampa = rigastampa.Replace("&INCA", sTemp)
 
