@@ -17,10 +17,10 @@ Partial Module Stampe
         Dim codice As String
         Dim cmd As SqlCeCommand
         Dim rec As String
-        Dim TotaleDocumenti As Single
-        Dim TotaleIncassi As Single
-        Dim ImportoDocumento As Single
-        Dim ImportoIncasso As Single
+        Dim TotaleDocumenti As Decimal
+        Dim TotaleIncassi As Decimal
+        Dim ImportoDocumento As Decimal
+        Dim ImportoIncasso As Decimal
 
         Try
             ' Set before any work, so only the Catch turns the result to False.
@@ -72,11 +72,17 @@ Partial Module Stampe
                     ' when the description is NULL. Both cases leave the payment field blank. This
                     ' query runs once per printed document.
                     Dim result1 As Object = cmd.ExecuteScalar()
+                    cmd.Dispose()
                     If Not result1 Is Nothing AndAlso Not IsDBNull(result1) Then
                         codicepag = ChkNull(result1, " ")
                     End If
                     ' carico lo scdheltro
                     rec = Trim(pLayoutCORPO)
+                    ' When &DPRE does not come before &NDOC, the layout's own slashes are removed
+                    ' here, before any field is filled, so slashes in the data are kept.
+                    If rec.IndexOf("&DPRE") >= rec.IndexOf("&NDOC") Then
+                        rec = rec.Replace("/", "")
+                    End If
                     codice = sWrite(codicepag, "A", 20)
                     rec = rec.Replace("&DPAG", codice)
                     codice = ChkNull(dsDatiStampa.Tables("EmessiDOCUMENTI").Rows(ris)("Codice"))
@@ -136,11 +142,9 @@ Partial Module Stampe
                         rec = rec.Replace("&NDOC", codice)
                     Else
                         rec = rec.Replace("&DPRE", "")
-                        ' This strips every slash still in the line, including any in the name,
-                        ' address and type fields already filled above. It must run before &NDOC
-                        ' is filled, or the slash joining number and numerator would be removed
-                        ' too. The date is filled later, so its slashes survive.
-                        rec = rec.Replace("/", "")
+                        ' The layout's slashes were removed when the line was loaded, before the
+                        ' name, address and type fields were filled. The date is filled later, so
+                        ' its slashes survive.
                         ' controllo numero / numeratore
                         codice = Trim(ChkNull(dsDatiStampa.Tables("EmessiDOCUMENTI").Rows(ris)("NumeroDocumento"), "")) + "/" + Trim(ChkNull(dsDatiStampa.Tables("EmessiDOCUMENTI").Rows(ris)("NumeratoreDocumento"), ""))
                         codice = sWrite(codice, "A", 18)
@@ -163,9 +167,7 @@ Partial Module Stampe
                         codice = sWrite(ImportoIncasso, "N", 8, "####0.00")
                         rec = rec.Replace("&INCA", codice)
                     Else
-                        ' A NULL total or a NULL Importo (document with no incasso) becomes 0. The
-                        ' Decimal value is then stored in Single, and the totals add up those
-                        ' Single values.
+                        ' A NULL total or a NULL Importo (document with no incasso) becomes 0.
                         ImportoDocumento = ChkNull(dsDatiStampa.Tables("EmessiDOCUMENTI").Rows(ris)("TotaleLordoDocumento"), 0D)
                         codice = sWrite(ImportoDocumento, "N", 8, "####0.00")
                         rec = rec.Replace("&DVAL", codice)
@@ -237,10 +239,10 @@ Partial Module Stampe
         Dim codice As String
         Dim cmd As SqlCeCommand
         Dim rec As String
-        Dim TotaleDocumenti As Single
-        Dim TotaleIncassi As Single
-        Dim ImportoDocumento As Single
-        Dim ImportoIncasso As Single
+        Dim TotaleDocumenti As Decimal
+        Dim TotaleIncassi As Decimal
+        Dim ImportoDocumento As Decimal
+        Dim ImportoIncasso As Decimal
 
         Try
             CompilaDati_DE = True
@@ -291,11 +293,15 @@ Partial Module Stampe
                     cmd = New SqlCeCommand(sql_str, gConn)
                     cmd.Parameters.AddWithValue("@Cliente", dsDatiStampa.Tables("EmessiDOCUMENTI").Rows(ris)("Cliente"))
                     Dim result1 As Object = cmd.ExecuteScalar()
+                    cmd.Dispose()
                     If Not result1 Is Nothing AndAlso Not IsDBNull(result1) Then
                         codicepag = ChkNull(result1, " ")
                     End If
                     ' carico lo scdheltro
                     rec = Trim(pLayoutCORPO)
+                    If rec.IndexOf("&DPRE") >= rec.IndexOf("&NDOC") Then
+                        rec = rec.Replace("/", "")
+                    End If
                     codice = sWrite(codicepag, "A", 20)
                     rec = rec.Replace("&DPAG", codice)
                     codice = ChkNull(dsDatiStampa.Tables("EmessiDOCUMENTI").Rows(ris)("Codice"))
@@ -341,9 +347,8 @@ Partial Module Stampe
                         rec = rec.Replace("&NDOC", codice)
                     Else
                         rec = rec.Replace("&DPRE", "")
-                        ' Same rule as the B report: all slashes in the line so far are removed
-                        ' before the joined "number/numerator" is inserted.
-                        rec = rec.Replace("/", "")
+                        ' Same rule as the B report: the layout's slashes were removed when the
+                        ' line was loaded, before the joined "number/numerator" is inserted.
                         ' controllo numero / numeratore
                         codice = Trim(ChkNull(dsDatiStampa.Tables("EmessiDOCUMENTI").Rows(ris)("NumeroDocumento"), "")) + "/" + Trim(ChkNull(dsDatiStampa.Tables("EmessiDOCUMENTI").Rows(ris)("NumeratoreDocumento"), ""))
                         codice = sWrite(codice, "A", 18)
