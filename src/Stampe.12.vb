@@ -57,6 +57,7 @@ Partial Module Stampe
 
                 For i = 0 To ds.Tables("PrezziVARIATI").Rows.Count - 1
                     buff = Trim(pLayoutCORPO)
+                    If Not (buff.IndexOf("&DPRE") < buff.IndexOf("&NDOC")) Then buff = buff.Replace("/", "")
 
                     sb = sWrite(ChkNull(ds.Tables("PrezziVARIATI").Rows(i)("Codice"), ""), "A", 8)
                     buff = buff.Replace("&ACOD", sb)
@@ -89,9 +90,8 @@ Partial Module Stampe
                         buff = buff.Replace("&NDOC", sb)
                     Else
                         buff = buff.Replace("&DPRE", "")
-                        ' Every slash already in the line is removed before &NDOC is filled, so
-                        ' the only slash left is the one inserted below.
-                        buff = buff.Replace("/", "")
+                        ' The template's slashes were removed when the row was started, before
+                        ' the article data was filled, so the slash inserted below is kept.
                         sb = Trim(ChkNull(ds.Tables("PrezziVARIATI").Rows(i)("NumeroDocumento"), "")) & "/" & _
                              Trim(ChkNull(ds.Tables("PrezziVARIATI").Rows(i)("NumeratoreDocumento"), ""))
                         buff = buff.Replace("&NDOC", sb)
@@ -157,10 +157,10 @@ Partial Module Stampe
         Dim ds As DataSet = New DataSet
         Dim Ok As Boolean = True
         Dim i As Integer
-        Dim Importo As Single
-        Dim TotImporto As Single = 0
-        Dim ImportoOriginale As Single
-        Dim TotImportoOriginale As Single = 0
+        Dim Importo As Decimal
+        Dim TotImporto As Decimal = 0
+        Dim ImportoOriginale As Decimal
+        Dim TotImportoOriginale As Decimal = 0
         Dim iPos1 As Integer, iPos2 As Integer
         Dim buff As String
         Dim sb As String
@@ -198,6 +198,9 @@ Partial Module Stampe
 
                 For i = 0 To ds.Tables("SospesiINCASSATI").Rows.Count - 1
                     buff = Trim(pLayoutCORPO)
+                    ' When the "number/numerator" form is used, template slashes go before any
+                    ' data is inserted, so the inserted text keeps its own slashes.
+                    If Not (buff.IndexOf("&DPRE") < buff.IndexOf("&NDOC")) Then buff = buff.Replace("/", "")
 
                     sb = ChkNull(ds.Tables("SospesiINCASSATI").Rows(i)("Codice"), "")
                     ' Pad and cut to an exact width before sWrite, so sWrite always receives 15
@@ -250,9 +253,6 @@ Partial Module Stampe
                         buff = buff.Replace("&NDOC", sb)
                     Else
                         buff = buff.Replace("&DPRE", "")
-                        ' Same as the price report: template slashes go before the
-                        ' "number/numerator" text is inserted, so its own slash survives.
-                        buff = buff.Replace("/", "")
                         sb = Trim(ChkNull(ds.Tables("SospesiINCASSATI").Rows(i)("NumeroDocumento"), "")) & "/" & _
                              Trim(ChkNull(ds.Tables("SospesiINCASSATI").Rows(i)("NumeratoreDocumento"), ""))
                         sb = sWrite(sb, "A", 18)
