@@ -13,10 +13,10 @@ Partial Module Stampe
         Try
             Ret = True
 
-            Dim ImpLordo As Single
-            Dim ImpIncassato As Single
-            Dim ImpIncSospesi As Single
-            Dim ImpLordoSospesi As Single
+            Dim ImpLordo As Decimal
+            Dim ImpIncassato As Decimal
+            Dim ImpIncSospesi As Decimal
+            Dim ImpLordoSospesi As Decimal
             Dim j As Integer
             Dim Start1 As Integer
             Dim Length1 As Integer
@@ -97,7 +97,7 @@ Partial Module Stampe
             ' TOTLORD covers every non-cancelled sales document not yet sent to the host, not only
             ' the documents listed above. It can therefore exceed the listed values.
             SQL = "SELECT SUM(TotaleLordoDocumento) AS TotLordo FROM DocumentiTeste WHERE InHost = 0 and Annullato = 0 AND " & sql_SoloDocVendita("TipoDocumento")
-            Dim TOTLORD As Single = ChkNull(EseguiSQL(SQL, True), 0)
+            Dim TOTLORD As Decimal = ChkNull(EseguiSQL(SQL, True), 0)
             'Compila Dati DocumentiTotali documenti e documenti annullati
             pTesta = pLayoutTESTA
             ' Date and time are taken when the summary is compiled, not from the documents.
@@ -119,7 +119,7 @@ Partial Module Stampe
             '   DOCUMENTI
             '--------------------------------------------
             CorpoDoc = ""
-            Dim Incassato As Single
+            Dim Incassato As Decimal
             Dim RigaDoc As String
             Dim s As String
             ImpIncassato = 0
