@@ -56,9 +56,9 @@ Partial Module Stampe
             If CodiceIva = TabIVA(i).CodiceIVA Then
                 TabIVA(i).ImponibileIVA += ImponibileIVA
                 ' Matched by code only, so the entry keeps the rate, description and type of its
-                ' first call. The rate is rounded to two decimals before multiplying (22 gives
-                ' 0.22), and tax is added per call without rounding.
-                TabIVA(i).ImpostaIVA += ImponibileIVA * Utility.RoundCent(TabIVA(i).AliquotaIVA / 100, 2)
+                ' first call. The full rate is applied (22 gives 0.22), and tax is added per call
+                ' without rounding.
+                TabIVA(i).ImpostaIVA += ImponibileIVA * TabIVA(i).AliquotaIVA / 100
                 TrovatoIVA = True
                 Exit For
             End If
@@ -70,7 +70,7 @@ Partial Module Stampe
             TabIVA(i).CodiceIVA = CodiceIva
             TabIVA(i).DescrizioneIVA = Descrizione
             TabIVA(i).ImponibileIVA = ImponibileIVA
-            TabIVA(i).ImpostaIVA = ImponibileIVA * Utility.RoundCent(TabIVA(i).AliquotaIVA / 100, 2)
+            TabIVA(i).ImpostaIVA = ImponibileIVA * TabIVA(i).AliquotaIVA / 100
             ' A non-numeric TipoIva throws InvalidCastException here.
             TabIVA(i).TipoIVA = CType(TipoIva, Short)
             pNumIVANuovo += 1
