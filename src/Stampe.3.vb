@@ -15,6 +15,7 @@ Partial Module Stampe
         Dim xSQL As String
         Dim xCMD As SqlCeCommand
         Dim DR As SqlCeDataReader, DRIva As SqlCeDataReader
+        Dim IvaLetta As Boolean
         Dim drDoc As DataRow, drRighe As DataRow
 
         Dim JJ As Integer, II As Integer
@@ -812,6 +813,7 @@ Partial Module Stampe
                 End If
 
                 DRIva = xCMD.ExecuteReader
+                Try
 
 
                 ImportoNonIvato = 0 ' Imponibile iva
@@ -853,7 +855,8 @@ Partial Module Stampe
                 Call Prepara_CastelletoIVA(Convert.ToDecimal(drRighe("AliquotaIVA")), ImportoNonIvato, ImportoIvato)
 
 
-                If DRIva.Read Then
+                IvaLetta = DRIva.Read
+                If IvaLetta Then
                     ' For an exempt customer, a gift line enters the new summary at price ×
                     ' quantity and other lines at ImportoNonIvato. For other customers every line
                     ' enters at ImportoIvato. A line with no matching CodiciIVA row is left out of
@@ -1177,9 +1180,9 @@ Partial Module Stampe
                             RigaDoc = RigaDoc.Replace("&ASC3", AppoStringa.Replace(".", ","))
 
 
-                            ' Zero-price lines print no VAT code. Other lines take it from this
-                            ' line's CodiciIVA row, which must have been read.
-                            If CDec(drRighe("PrezzoUnitario")) = 0 Then
+                            ' Zero-price lines, and lines with no CodiciIVA row, print no VAT
+                            ' code. Other lines take it from this line's CodiciIVA row.
+                            If CDec(drRighe("PrezzoUnitario")) = 0 OrElse Not IvaLetta Then
                                 RigaDoc = RigaDoc.Replace("&COIVA", "  ")
                             Else
                                 'codice iva dal record iva appena letto
@@ -1193,7 +1196,7 @@ Partial Module Stampe
 
                             If Convert.ToChar(drRighe("TipoRiga")) = gCausaleRiga(2).TipoRiga Then
                                 'RIGA OMAGGIO
-                                RigaDoc = RigaDoc.Replace("&COIVA", DRIva.Item("CodiceIva").ToString)
+                                RigaDoc = RigaDoc.Replace("&COIVA", If(IvaLetta, DRIva.Item("CodiceIva").ToString, "  "))
 
                                 ' Articles of type O print as "Gadget" with no rate. Other gifts
                                 ' show the rate only when gRecuperoIVAOmaggi is set and the
@@ -1245,7 +1248,7 @@ Partial Module Stampe
                                 'RIGA DI STAMPA SOLO RESI
                                 AppoStringa = sWrite(drRighe("AliquotaIVA"), "N", 2, "#0")
                                 RigaDoc = RigaDoc.Replace("&AIVA", AppoStringa.Replace(".", ","))
-                                RigaDoc = RigaDoc.Replace("&COIVA", DRIva.Item("CodiceIva").ToString)
+                                RigaDoc = RigaDoc.Replace("&COIVA", If(IvaLetta, DRIva.Item("CodiceIva").ToString, "  "))
                                 AppoStringa = "Reso ven.".PadLeft(9)
 
                                 RigaDoc = RigaDoc.Replace("&SCV", "")
@@ -1263,7 +1266,7 @@ Partial Module Stampe
                             ElseIf Convert.ToChar(drRighe("TipoRiga")) = gCausaleRiga(5).TipoRiga Then
                                 'RIGA DI STAMPA SOLO RESI NON VENDIBILI
                                 AppoStringa = sWrite(drRighe("AliquotaIVA"), "N", 2, "#0")
-                                RigaDoc = RigaDoc.Replace("&COIVA", DRIva.Item("CodiceIva").ToString)
+                                RigaDoc = RigaDoc.Replace("&COIVA", If(IvaLetta, DRIva.Item("CodiceIva").ToString, "  "))
                                 RigaDoc = RigaDoc.Replace("&AIVA", AppoStringa.Replace(".", ","))
                                 AppoStringa = "Reso n.v.".PadLeft(9)
 
@@ -1350,8 +1353,11 @@ Partial Module Stampe
 
                 End If
 
-                DRIva.Close()
-                DRIva.Dispose()
+                Finally
+                    DRIva.Close()
+                    DRIva.Dispose()
+                    xCMD.Dispose()
+                End Try
             Next
 
         End If
