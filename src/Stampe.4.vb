@@ -22,9 +22,9 @@ Partial Module Stampe
             Dim strCorpo As String
             Dim indice, i As Integer
 
-            Dim xNumeroDocumento As Single
-            Dim xImportoIncasso As Single
-            Dim lT As Single
+            Dim xNumeroDocumento As Decimal
+            Dim xImportoIncasso As Decimal
+            Dim lT As Decimal
             Dim PrimaParte As String
             Dim SecondaParte As String
 
@@ -32,9 +32,9 @@ Partial Module Stampe
 
             Dim Select_AGENTE As String
 
-            Dim tVenduto As Single
-            Dim tIncassato As Single
-            Dim tOnere As Single
+            Dim tVenduto As Decimal
+            Dim tIncassato As Decimal
+            Dim tOnere As Decimal
 
 
             Ritorno = True
