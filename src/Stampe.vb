@@ -160,11 +160,13 @@ Partial Module Stampe
                 End If
 
                 '' Connect to SPP or DUN profile and try to use CommApi, KitlPort, COMx
-                nReturn = BTH_Connect(nIndex, 0, -1, True) ' -1 = Profile Auto-Select
-                ' The call above passes 0 as nProfile and -1 as nPort, with encryption on.
-                If 0 <> nReturn Then
-                    MessageBox.Show("Errore nel collegamento BLUETOOTH: " & nReturn.ToString, "BTH_Connect")
-                    rBool = False
+                If rBool Then
+                    nReturn = BTH_Connect(nIndex, 0, -1, True) ' -1 = Profile Auto-Select
+                    ' The call above passes 0 as nProfile and -1 as nPort, with encryption on.
+                    If 0 <> nReturn Then
+                        MessageBox.Show("Errore nel collegamento BLUETOOTH: " & nReturn.ToString, "BTH_Connect")
+                        rBool = False
+                    End If
                 End If
             End If
             ''''
@@ -375,6 +377,9 @@ Partial Module Stampe
                 tw.Write(s)
                 tw.Close()
                 tw.Dispose()
+            Else
+                ' A later copy of this document finds no file to send.
+                File.Delete(pPathNameFileTemp)
             End If
         Else
             'RITARDO MI SERVE PER DARE IL TEMPO ALLA 730X DI FARE IL FLUSCH DEL BUFFER
@@ -384,7 +389,9 @@ Partial Module Stampe
             End If
         End If
         'mando in stampa il file che ho creato
-        rBool2 = InviaSuSERIALE(pPathNameFileTemp, True)
+        If rBool OrElse Not PrimaCopia Then
+            rBool2 = InviaSuSERIALE(pPathNameFileTemp, True)
+        End If
         'Ora se tutto va bene devo settare il flag stampato
         If rBool2 Then
             If Tipo = pTDIncasso Then
