@@ -46,7 +46,7 @@ Public Class TimeTool
 
             End Try
 
-            Return (System.Convert.ToInt32(st.wHour) + l_objTimeSpan.Hours).ToString()
+            Return (((System.Convert.ToInt32(st.wHour) - l_objTimeSpan.Hours) Mod 24 + 24) Mod 24).ToString()
         End Get
         Set(ByVal value As String)
             Dim l_objTimeSpan As TimeSpan
@@ -67,12 +67,12 @@ Public Class TimeTool
 
             End Try
 
-            'az időeltolódással csökkentett új érték
+            'az időeltolódással növelt új érték
             'és 24 maradékosztva ezzel
-            st.wHour = System.Convert.ToUInt16(((CInt(value) - l_objTimeSpan.Hours) Mod 24 + 24) Mod 24)
+            st.wHour = System.Convert.ToUInt16(((CInt(value) + l_objTimeSpan.Hours) Mod 24 + 24) Mod 24)
 
             ' The hour above is wrapped with Mod 24, then plus 24, then Mod 24 again, because VB
-            ' Mod keeps the sign of the dividend. For example, value 0 with an offset of 2 hours
+            ' Mod keeps the sign of the dividend. For example, value 0 with an offset of -2 hours
             ' gives -2, which becomes 22.
             SetSystemTime(st)
         End Set
