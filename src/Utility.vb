@@ -202,7 +202,7 @@ Module Utility
       If mBarcode.StartsWith("15") Then
         ' 15 - [N]2 + DATA - AAMMGG [N]6 + ...
         If mBarcode.Length = 8 Then
-          DataScadenza = DateTime.Parse(mBarcode.Substring(2, 2) & "/" & mBarcode.Substring(4, 2) & "/" & mBarcode.Substring(6, 2))
+          DataScadenza = DateTime.Parse(mBarcode.Substring(6, 2) & "/" & mBarcode.Substring(4, 2) & "/" & mBarcode.Substring(2, 2))
         ElseIf mBarcode.Length >= 8 Then
           DataScadenza = DateTime.Parse(mBarcode.Substring(6, 2) & "/" & mBarcode.Substring(4, 2) & "/" & mBarcode.Substring(2, 2))
           mBarcode = mBarcode.Remove(0, 8)
@@ -304,9 +304,9 @@ Module Utility
         If mBarcode.Length >= 10 Then
           iDivisore = CInt(10 ^ Convert.ToDouble(mBarcode.Substring(3, 1)))
           sNumDecimali = mBarcode.Substring(4, 6)
-          ' This also writes PesoNetto. If 310x and 330x are both present, the one later in the
-          ' string wins.
-          PesoNetto = Convert.ToDecimal(sNumDecimali) / iDivisore
+          ' This writes PesoNetto only when no 310x was read before it; a 310x read after it
+          ' overwrites it.
+          If PesoNetto = 0 Then PesoNetto = Convert.ToDecimal(sNumDecimali) / iDivisore
           mBarcode = mBarcode.Remove(0, 10)
           DecodificaGSI128()
         Else
@@ -1108,7 +1108,7 @@ Module Utility
 
   Friend Function PreparaRICERCA(ByVal Value As String) As String
 
-    PreparaRICERCA = System.Text.RegularExpressions.Regex.Replace(Value, "['%*\\[\\]]", New System.Text.RegularExpressions.MatchEvaluator(AddressOf OnLikeEscapeEvaluate))
+    PreparaRICERCA = System.Text.RegularExpressions.Regex.Replace(Value, "['%*\[\]]", New System.Text.RegularExpressions.MatchEvaluator(AddressOf OnLikeEscapeEvaluate))
 
   End Function
 
@@ -1171,8 +1171,8 @@ Module Utility
             End If
           End If
         Next
+        rk.Close()
       End If
-      rk.Close()
 
     Catch ex As Exception
       appo = False
@@ -1208,8 +1208,8 @@ Module Utility
             appo = tempDWORD.ToString()
           End If
         Next
+        rk.Close()
       End If
-      rk.Close()
 
     Catch ex As Exception
       MessageBox.Show("Get_PDALaserButton. Errore: " & ex.Message)
@@ -1401,8 +1401,8 @@ Module Utility
 
       If err Then
         If pos < stato.Length Then
-          sender.Text = sender.Text.Substring(0, pos - 1) & sender.Text.Substring(pos + 1)
-          sender.SelectionStart = pos + 1
+          sender.Text = sender.Text.Substring(0, pos - 1) & sender.Text.Substring(pos)
+          sender.SelectionStart = pos - 1
         Else
           sender.Text = sender.Text.Substring(0, pos - 1)
           sender.SelectionStart = pos
