@@ -82,6 +82,7 @@ Public Sub Login(ByVal UtenteFTP As String, ByVal PasswordFTP As String)
     Try
         ' The session must exist before the connection, because the connection handle is
         ' opened on hInternetSession.
+        Me.FTPDisconnect()
         Me.FTPIOpen()
         Me.FTPIConnect(Me.mRemoteHost, UtenteFTP, PasswordFTP)
     Catch ex As Exception
@@ -328,7 +329,7 @@ Function FTPElencoFile(ByVal strPath As String, ByVal Elenco As List(Of String))
             End If
         Else
             ' API failed on FTPFtpFindFirstFile (probably due to file not found)
-            If FTPGetError() Then
+            If FTPGetError() AndAlso intErrorValue <> 18 Then
                 Throw New Exception("FTPFTPFirstFile failed, error value: " & intErrorValue.ToString & " - " & strErrorText)
             End If
         End If
@@ -339,8 +340,8 @@ Function FTPElencoFile(ByVal strPath As String, ByVal Elenco As List(Of String))
 End Function
 
 ''' <summary>
-''' This returns only the first matching name. hInternetFindFile keeps the handle from this
-''' lookup.
+''' This returns only the first matching name. The find handle from this lookup is closed
+''' before returning.
 ''' </summary>
 Function FTPFTPFirstFile(ByVal strPath As String) As String
     ' Defaulted the function to a blank string
@@ -367,6 +368,10 @@ Function FTPFTPFirstFile(ByVal strPath As String) As String
             End If
         End If
         strReturn = myFileData.fileName
+        If hInternetFindFile <> IntPtr.Zero Then
+            ModuloFTP.InternetCloseHandle(hInternetFindFile)
+            hInternetFindFile = IntPtr.Zero
+        End If
     Catch excFTPFirstFile As Exception
         If bolDebug Then Console.WriteLine(excFTPFirstFile.Message)
         Throw excFTPFirstFile
@@ -387,7 +392,7 @@ Sub FTPRiceviFile(ByVal strRemoteFile As String, ByVal strLocalFile As String)
 
         ' Passing False as the fail-if-exists argument lets the download overwrite an existing
         ' local file.
-        If Not ModuloFTP.FtpGetFile(hInternetConnection, strRemoteFile, strLocalFile, False, 0, 0, 0) Then
+        If Not ModuloFTP.FtpGetFile(hInternetConnection, strRemoteFile, strLocalFile, False, 0, mTransferType, 0) Then
             If FTPGetError() Then
                 Throw New Exception("FTPFTPGet failed, error value: " & intErrorValue.ToString & " - " & strErrorText)
             End If
@@ -408,7 +413,7 @@ Sub FTPInviaFile(ByVal strLocalFile As String, ByVal strRemoteFile As String)
         ' Clear out the VB Error Object and any API errors.
         FTPClearError()
 
-        If Not ModuloFTP.FtpPutFile(hInternetConnection, strLocalFile, strRemoteFile, 0, 0) Then
+        If Not ModuloFTP.FtpPutFile(hInternetConnection, strLocalFile, strRemoteFile, mTransferType, 0) Then
             If FTPGetError() Then
                 Throw New Exception("FTPFTPPut failed, error value: " & intErrorValue.ToString & " - " & strErrorText)
             End If
@@ -466,6 +471,7 @@ Sub FTPDisconnect()
         ' This is reached only when the close did not throw. A failed close leaves the handle
         ' set, so a later Quit tries again.
         hInternetSession = IntPtr.Zero
+        hInternetConnection = IntPtr.Zero
     End If
 End Sub
 
