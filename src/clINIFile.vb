@@ -100,6 +100,7 @@ Friend Class clINIFile
                 End If
             Catch ex As Exception
                 MsgBox("Errore lettura file INI. Chiave: " + loFileLine, MsgBoxStyle.Critical, "Dorvalin")
+                loStreamReader.Close()
                 Throw ex
             End Try
         End While
@@ -314,7 +315,7 @@ Friend Class clINIFile
         ' Cancello il file temporaneo
         loTempFile = IO.Path.Combine(IO.Path.GetDirectoryName(pINIFile), IO.Path.GetFileNameWithoutExtension(pINIFile) & ".TMP")
         File.Delete(loTempFile)
-        loStreamWriter = New StreamWriter(loTempFile, True)
+        loStreamWriter = New StreamWriter(loTempFile, True, Encoding.Default)
         loSezione = ""
 
         For loIndex = 0 To pTableINI.Rows.Count - 1
@@ -451,7 +452,7 @@ Friend Class clINIFile
         ' Cancello il file temporaneo
         loChiaveTemp = IO.Path.Combine(gPath, IO.Path.GetFileNameWithoutExtension(FileIni) & ".TMP")
         File.Delete(loChiaveTemp)
-        loStreamWriter = New IO.StreamWriter(loChiaveTemp, True)
+        loStreamWriter = New IO.StreamWriter(loChiaveTemp, True, Encoding.Default)
 
         If File.Exists(FileIni) Then
 
@@ -492,7 +493,7 @@ Friend Class clINIFile
             ' La sezione c'e' ma la chiave no: riscrivo il file aggiungendo la chiave sotto la sezione
             loStreamWriter.Close()
             File.Delete(loChiaveTemp)
-            loStreamWriter = New IO.StreamWriter(loChiaveTemp, True)
+            loStreamWriter = New IO.StreamWriter(loChiaveTemp, True, Encoding.Default)
             loStreamReader = New IO.StreamReader(FileIni, Encoding.Default)
             Do While loStreamReader.Peek >= 0
                 loLine = loStreamReader.ReadLine
