@@ -157,10 +157,12 @@ Partial Public Class frmAccontoSaldo
             cImporto.Text = Format(pImportoGiaIncassato, "###0.00")
         End If
 
-        If rbSaldo.Checked Then
-            cImporto.Text = Format(pImportoOriginale, "###0.00")
-        Else
-            cImporto.Text = Format(pImportoMINIMO, "###0.00")
+        If pnlTipoIncasso.Visible Then
+            If rbSaldo.Checked Then
+                cImporto.Text = Format(pImportoOriginale, "###0.00")
+            Else
+                cImporto.Text = Format(pImportoMINIMO, "###0.00")
+            End If
         End If
         Me.Enabled = True
         cImporto.SelectAll()
@@ -275,6 +277,8 @@ Partial Public Class frmAccontoSaldo
             wImportoGiaIncassato = CType(RoundCent(pImportoGiaIncassato, 2), Single)
             wImportoMINIMO = CType(RoundCent(pImportoMINIMO, 2), Single)
             cImporto.Text = cImporto.Text.Trim()
+            If cImporto.Text = "" Then cImporto.Text = "0,00"
+            If Not rbSaldo.Checked AndAlso cImportoTicket.Enabled Then gImportoCommissione = RoundCent(gCliente.Commissione * CType(cImportoTicket.Text, Decimal) / 100, 2)
             ' The net amount is cash plus ticket minus commission, the same formula
             ' cmdConferma_Click uses. With cash 0,00, a ticket of 50,00 and a commission of 1,00,
             ' the amount checked is 49,00.
@@ -504,7 +508,7 @@ Partial Public Class frmAccontoSaldo
                 cImportoTicket.Enabled = False
             End If
             cImportoTicket.Focus()
-            If rbSaldo.Checked Then
+            If rbSaldo.Checked Or pImportoOriginale < 0 Then
                 cImportoTicket.Enabled = False
             Else
                 cImportoTicket.Enabled = True
