@@ -325,13 +325,13 @@ Public Class frmCampagneOmaggiRighe
             ' All three price fields get the same price. PrezzoNetto is used when gTipoRecord is
             ' "1", otherwise PrezzoUFF1.
             If gTipoRecord = "1" Then
-                riga.Item("PrezzoCliente") = pDv.Item(i).Item("PrezzoNetto")
-                riga.Item("PrezzoUnitario") = pDv.Item(i).Item("PrezzoNetto")
-                riga.Item("PrezzoBase") = pDv.Item(i).Item("PrezzoNetto")
+                riga.Item("PrezzoCliente") = ChkNull(pDv.Item(i).Item("PrezzoNetto"), 0D)
+                riga.Item("PrezzoUnitario") = ChkNull(pDv.Item(i).Item("PrezzoNetto"), 0D)
+                riga.Item("PrezzoBase") = ChkNull(pDv.Item(i).Item("PrezzoNetto"), 0D)
             Else
-                riga.Item("PrezzoCliente") = pDv.Item(i).Item("PrezzoUFF1")
-                riga.Item("PrezzoUnitario") = pDv.Item(i).Item("PrezzoUFF1")
-                riga.Item("PrezzoBase") = pDv.Item(i).Item("PrezzoUFF1")
+                riga.Item("PrezzoCliente") = ChkNull(pDv.Item(i).Item("PrezzoUFF1"), 0D)
+                riga.Item("PrezzoUnitario") = ChkNull(pDv.Item(i).Item("PrezzoUFF1"), 0D)
+                riga.Item("PrezzoBase") = ChkNull(pDv.Item(i).Item("PrezzoUFF1"), 0D)
             End If
 
             'miei campi*************************************************
@@ -429,7 +429,7 @@ Public Class frmCampagneOmaggiRighe
                 ' lines, and so does any value below 1.
                 MoltiplicatoreTemp = InputBox("Mettere 0 per annullare", "Numero promozioni", "1")
 
-                If IsNumeric(MoltiplicatoreTemp) Then
+                If IsNumeric(MoltiplicatoreTemp) AndAlso Math.Round(CDbl(MoltiplicatoreTemp)) >= Short.MinValue AndAlso Math.Round(CDbl(MoltiplicatoreTemp)) <= Short.MaxValue Then
                     Moltiplicatore = CShort(MoltiplicatoreTemp)
                     Exit_Do = True
                 End If
