@@ -115,7 +115,7 @@ Partial Public Class frmCampagneOmaggiRighe2
 
         ' Type 3 rows are generated before the count check below, so the article search opens only
         ' when no promotion line had the gift row type.
-        If pTipoCampagna = "3" Then
+        If pTipoCampagna = "3" AndAlso gDS.Tables("DocumentiRighe").Select(pDs.RowFilter & " AND TipoOmaggio <> ''").Length = 0 Then
             'se non sono già presenti le righe omaggio genera in automatico le righe omaggio
             PreparaRighe_CampagnaOmaggi_Tipo3()
         End If
@@ -274,13 +274,13 @@ Partial Public Class frmCampagneOmaggiRighe2
 
                 'Gestione Prezzi
                 If gTipoRecord = "1" Then
-                    r("PrezzoCliente") = dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoNetto")
-                    r("PrezzoUnitario") = dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoNetto")
-                    r("PrezzoBase") = dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoNetto")
+                    r("PrezzoCliente") = ChkNull(dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoNetto"), 0D)
+                    r("PrezzoUnitario") = ChkNull(dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoNetto"), 0D)
+                    r("PrezzoBase") = ChkNull(dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoNetto"), 0D)
                 Else
-                    r("PrezzoCliente") = dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoUFF1")
-                    r("PrezzoUnitario") = dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoUFF1")
-                    r("PrezzoBase") = dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoUFF1")
+                    r("PrezzoCliente") = ChkNull(dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoUFF1"), 0D)
+                    r("PrezzoUnitario") = ChkNull(dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoUFF1"), 0D)
+                    r("PrezzoBase") = ChkNull(dsCampagneOmaggiRighe.Tables("CampagneOmaggiRighe").Rows(i).Item("PrezzoUFF1"), 0D)
                 End If
                 r("CausaleSconto1") = ""
                 r("CausaleSconto2") = ""
@@ -490,10 +490,8 @@ Partial Public Class frmCampagneOmaggiRighe2
                         pDs(RigaCorrente).Delete()
 
                         'Update NumeroRiga
-                        For i = 0 To pDs.Count - 1
-                            If CType(pDs(i)("NumeroRiga"), Int16) > NumRiga Then
-                                pDs(i)("NumeroRiga") -= 1
-                            End If
+                        For Each rNum As DataRow In gDS.Tables("DocumentiRighe").Select("DocumentoTesta = " & pNumDoc & " AND NumeroRiga > " & NumRiga)
+                            rNum("NumeroRiga") -= 1
                         Next
 
                         'Refresh Datagrid
@@ -530,8 +528,8 @@ Partial Public Class frmCampagneOmaggiRighe2
     ''' </summary>
     Private Function ChkData() As Boolean
         Dim i As Int16
-        Dim nTot As Int16
-        Dim nOmaggio As Int16
+        Dim nTot As Decimal
+        Dim nOmaggio As Decimal
 
         'GESTIONE PER SOLI OMAGGI
         If pDs.Count <> 0 Then
