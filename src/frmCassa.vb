@@ -208,7 +208,7 @@ Partial Public Class frmCassa
     ''' example 2 × 50 + 3 × 1 + 0,40 gives "103,40".
     ''' </summary>
     Private Sub RicalcolaTotale()
-        txtSomma.Text = (CDec(nud1.Text) + CDec(nud10.Text) * 10 + CDec(nud100.Text) * 100 + CDec(nud2.Text) * 2 + CDec(nud20.Text) * 20 + CDec(nud200.Text) * 200 + CDec(nud5.Text) * 5 + CDec(nud50.Text) * 50 + CDec(nud500.Text) * 500 + CDec(cImporto.Text)).ToString("N2")
+        txtSomma.Text = (CDec(nud1.Text) + CDec(nud10.Text) * 10 + CDec(nud100.Text) * 100 + CDec(nud2.Text) * 2 + CDec(nud20.Text) * 20 + CDec(nud200.Text) * 200 + CDec(nud5.Text) * 5 + CDec(nud50.Text) * 50 + CDec(nud500.Text) * 500 + If(cImporto.Text.Trim = "", 0D, CDec(cImporto.Text))).ToString("N2")
     End Sub
 
 End Class

@@ -232,13 +232,13 @@ Public Class CassaTests
 
     ''' <summary>
     ''' J29: Distinta shows the cash (collections less cheques); the banknotes and coins counted are
-    ''' saved as the slip, read back and changed the next time.
+    ''' saved as the slip, read back and changed the next time; cleared coins count as none.
     ''' </summary>
     <Fact>
     Public Sub J29_DistintaVersamento()
         Main.EseguiSQL("INSERT INTO Incassi (Agente, Incasso, Annullato, Cliente, Importo, RifSospeso, DocumentoTestaStampa, Stampato, InHost) VALUES (1, 1, 0, 1, 175.5, 1, -1, 0, 0)")
         Main.EseguiSQL("INSERT INTO Assegni (Agente, Assegno, Annullato, Cliente, DataIncasso, DataAssegno, Importo, InHost) VALUES (1, 1, 0, 1, '20261214', '20261214', 100, 0)")
-        Dim Contanti As String = "", Riletto As String = ""
+        Dim Contanti As String = "", Riletto As String = "", Contato As String = ""
         Using d As New Dialoghi()
             d.Quando(Of frmCassa)(Sub(f) Appena(Function() f.MI1.Text <> "",
                                                 Sub()
@@ -256,15 +256,27 @@ Public Class CassaTests
                                                     Riletto = f.nud50.Text & " " & f.nud10.Text & " " & f.cImporto.Text
                                                     f.nud50.Text = "0"
                                                     f.nud20.Text = "3"
+                                                    f.cImporto.Focus()
+                                                    f.cImporto.Text = ""
+                                                    f.nud50.Focus()
+                                                    Contato = f.txtSomma.Text
                                                     f.cmdConferma.PerformClick()
                                                 End Sub))
-            Menu(d, 2, 3, 4)
+            ' An error of the form's own handlers ends up in Contato instead of an error window.
+            Dim Errore As New Threading.ThreadExceptionEventHandler(Sub(s, e) Contato = e.Exception.Message)
+            AddHandler Application.ThreadException, Errore
+            Try
+                Menu(d, 2, 3, 4)
+            Finally
+                RemoveHandler Application.ThreadException, Errore
+            End Try
             Assert.Empty(d.Messaggi)
         End Using
         Assert.Equal("75,50", Contanti)
         Assert.Equal("1 2 5,50", Riletto)
+        Assert.Equal("80,00", Contato)
         Dim r As DataRow = PacchettoSede.Riga("SELECT * FROM Distinta")
-        Assert.Equal({0D, 3D, 2D, 5.5D, 5D, 0D}, PacchettoSede.Numeri(r, "num50", "num20", "num10", "Moneta", "NumDistinta", "InHost"))
+        Assert.Equal({0D, 3D, 2D, 0D, 5D, 0D}, PacchettoSede.Numeri(r, "num50", "num20", "num10", "Moneta", "NumDistinta", "InHost"))
     End Sub
 
     ''' <summary>
