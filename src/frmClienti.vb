@@ -709,7 +709,7 @@ Public Class frmClienti
             ' If the edited client is still at the same position under the old sort and filter, it
             ' is reselected. Otherwise it is located in the full sorted list and the view is
             ' filtered to start at its name.
-            If mCliente = CType(pDs.Item(mIDX)("Cliente"), Integer) Then
+            If mIDX < pDs.Count AndAlso mCliente = CType(pDs.Item(mIDX)("Cliente"), Integer) Then
                 SelezionaRiga(mIDX)
             Else
                 mDs = New DataView(gDS.Tables("Clienti"))
@@ -728,7 +728,7 @@ Public Class frmClienti
                 ' kept.
                 pDisattivaRicerca = True
                 If pRicercaCodice Then
-                    cRicerca.Text = CType(mDs.Item(n)("Cliente"), String)
+                    cRicerca.Text = CType(mDs.Item(n)("Codice"), String)
                 Else
                     cRicerca.Text = CType(mDs.Item(n)("RagioneSociale1"), String)
                 End If
