@@ -165,6 +165,7 @@ Public Class frmCreateDatabase
             Next
         End If
 
+        cmd.Dispose()
         Return bOK
     End Function
 
