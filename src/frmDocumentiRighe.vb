@@ -830,7 +830,7 @@ Public Class frmDocumentiRighe
         dgDocumentiRighe.DataSource = Nothing
 
         'DELETE RIGHE OMAGGIO
-        Dim MasterRow As Integer = Convert.ToInt16(pDs.Item(IdxSel).Item("DocRigaLegameXperY"))
+        Dim MasterRow As Integer = Convert.ToInt32(pDs.Item(IdxSel).Item("DocRigaLegameXperY"))
         ' The link to the master row is read first, because the deleted row leaves the view. Then
         ' the row of the same campaign whose DocumentoRiga is that id goes as well.
         pDs.Item(IdxSel).Delete()
@@ -1036,7 +1036,7 @@ Public Class frmDocumentiRighe
               ' After this loop Bacini equals UBound + 1, so the ReDim below grows the array by
               ' one slot and stores the new supplier there. Suppliers A, B, A give {Nothing, A,
               ' B}.
-              For Bacini = 0 To UBound(TmpBacini)
+              For Bacini = 1 To UBound(TmpBacini)
                 If ActualBacino = TmpBacini(Bacini) Then Bacino_Exists = True
               Next
               If Not Bacino_Exists Then
@@ -1231,7 +1231,11 @@ Public Class frmDocumentiRighe
         ' Recomputed because the rows may have changed since the last refresh. Stock documents
         ' store zero.
         If Not pClDocumento.pDocMagazzino Then
+          Dim FiltroRighe As String = pDs.RowFilter
+          ' A supplier's document totals its own rows only.
+          If Fornitore <> "0" Then pDs.RowFilter = "DocumentoTesta = " & pDocumento & " AND ISNULL(CodiceFornitore, '') = " & DApice(Fornitore)
           pTotDocumento = Calcola_TotaleDocumento(Not pClDocumento Is Nothing AndAlso pClDocumento.pGestioneIVA)
+          pDs.RowFilter = FiltroRighe
         Else
           pTotDocumento = 0
         End If
@@ -1373,7 +1377,7 @@ Public Class frmDocumentiRighe
 
         panelElabora_Visibile(True)
 
-        If Not pIsNewDoc Then ' SE NON SI TRATTA DI UN NUOVO DOCUMENTO
+        If Not pIsNewDoc AndAlso (Fornitore = "0" OrElse gNumDocMultiBolla = pDocumento) Then ' SE NON SI TRATTA DI UN NUOVO DOCUMENTO
 
           'LEGGE LE GIACENZE RIPRISTINANDO LA MERCE
           If pClDocumento.pGestioneGiacenze Then
@@ -1459,11 +1463,14 @@ Public Class frmDocumentiRighe
           Dim NeedNoIvato As Boolean = gCliente.CliID > 0 AndAlso gCliente.EsenteIVA
           Dim TipoValorizzazione As String = If(pClDocumento Is Nothing, "", pClDocumento.pTipoValorizzazione)
 
-          ' Totals cover every non-deleted row of the table, whatever its supplier. Quantita1, the
-          ' price and the three discounts must be non-null or Convert.ToDecimal throws; a null
-          ' Quantita2 is skipped.
+          ' Totals cover every non-deleted row of this supplier, or of the whole table for "0".
+          ' Quantita1, the price and the three discounts must be non-null or Convert.ToDecimal
+          ' throws; a null Quantita2 is skipped.
           For i = 0 To gDS.Tables("DocumentiRighe").Rows.Count - 1
             If gDS.Tables("DocumentiRighe").Rows(i).RowState = DataRowState.Deleted Then
+              Continue For
+            End If
+            If Fornitore <> "0" AndAlso Convert.ToString(gDS.Tables("DocumentiRighe").Rows(i).Item("CodiceFornitore")) <> Fornitore Then
               Continue For
             End If
 
