@@ -530,8 +530,8 @@ Partial Public Class frmExport
 
                     ' Both files are created only when there are headers, so PARI2 can exist even
                     ' if empty.
-                    Dim txtDoc As IO.TextWriter = System.IO.File.CreateText(gExportPath & "\PATE2." & gCodAgente)
-                    Dim txtRig As IO.TextWriter = System.IO.File.CreateText(gExportPath & "\PARI2." & gCodAgente)
+                    Using txtDoc As IO.TextWriter = System.IO.File.CreateText(gExportPath & "\PATE2." & gCodAgente)
+                    Using txtRig As IO.TextWriter = System.IO.File.CreateText(gExportPath & "\PARI2." & gCodAgente)
 
                     While rDoc.Read
                         SelectDoc = rDoc.GetString(4)               'Tipo Documento: "OV", "ES", "VC"...
@@ -903,6 +903,8 @@ Partial Public Class frmExport
                     End While
                     txtDoc.Close() : txtDoc.Dispose()
                     txtRig.Close() : txtRig.Dispose()
+                    End Using
+                    End Using
                 End If
                 rDoc.Close()
             End Using
@@ -930,7 +932,7 @@ Partial Public Class frmExport
                 If rsIncassi.HasRows Then
                     DaEsportare = True
 
-                    Dim txtRig As IO.TextWriter = System.IO.File.CreateText(gExportPath & "\PAIN2." & gCodAgente)
+                    Using txtRig As IO.TextWriter = System.IO.File.CreateText(gExportPath & "\PAIN2." & gCodAgente)
 
                     While rsIncassi.Read
                         Dim lNumInc As Long
@@ -943,7 +945,7 @@ Partial Public Class frmExport
                         If lNumInc = 0 Then
                             MsgBox("incasso anomalo")
                         End If
-                        SelectRig = Format(rsIncassi.GetInt32(14), "000000000000000")    'Id Incasso HHT
+                        SelectRig = Format(lNumInc, "000000000000000")    'Id Incasso HHT
                         If Not rsIncassi.IsDBNull(1) Then
                             SelectRig &= StringBoolean(ChkNull(rsIncassi.GetBoolean(1), False))    'Valido
                         Else
@@ -996,6 +998,7 @@ Partial Public Class frmExport
                         txtRig.WriteLine(SelectRig)
                     End While
                     txtRig.Close() : txtRig.Dispose()
+                    End Using
                 End If
                 rsIncassi.Close()
             End Using
@@ -1038,7 +1041,7 @@ Partial Public Class frmExport
                         SelectRig &= gCodAgente                                             'CodiceAgente
                         ' Negative amounts use 13 digits so that, with the minus sign, they take
                         ' 14 characters like positive ones.
-                        If rsAssegni.GetDecimal(6) > 0 Then                              'Importo
+                        If rsAssegni.GetDecimal(6) >= 0 Then                              'Importo
                             SelectRig &= (rsAssegni.GetDecimal(6) * 100).ToString("00000000000000")
                         Else
                             SelectRig &= (rsAssegni.GetDecimal(6) * 100).ToString("0000000000000")
@@ -1475,8 +1478,11 @@ Partial Public Class frmExport
                     ' The connection is closed so the database file is not held open while it is
                     ' copied, and it is reopened right after.
                     CloseDBConnection()
-                    File.Copy(gDatabaseFile, sDBBak, True)
-                    OpenDBConnection("")
+                    Try
+                        File.Copy(gDatabaseFile, sDBBak, True)
+                    Finally
+                        OpenDBConnection("")
+                    End Try
                 End If
 
                 esito = True
