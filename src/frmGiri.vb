@@ -69,6 +69,7 @@ Public Class frmGiri
         If mWidth <> Screen.PrimaryScreen.Bounds.Width Then
             mWidth = Screen.PrimaryScreen.Bounds.Width
             SettaGrid()
+            ColumsWidth()
         End If
     End Sub
 #End Region
@@ -172,6 +173,7 @@ Public Class frmGiri
                     "LEFT OUTER JOIN ClientiAltro ON Clienti.Cliente = ClientiAltro.Cliente " & _
                     "LEFT OUTER JOIN CausaliMancataVisita " & _
                     "ON Giri.CausaleMancataVisita = CausaliMancataVisita.CausaleMancataVisita " & _
+                    "WHERE Giri.Agente = " & gAgente & " " & _
                     "ORDER BY Giri.Giro, Giri.Giorno, Giri.Visitato"
             LoadData.LoadDSTable(gDS, pSql, "Giri")
         End If
@@ -316,7 +318,7 @@ Public Class frmGiri
     Private Sub SelezionaRiga(Optional ByVal Idx As Integer = -1)
         If pLoaded Then
             If pDs.Count > 0 Then
-                If dgGiri.CurrentRowIndex > 0 Then
+                If dgGiri.CurrentRowIndex >= 0 Then
                     dgGiri.UnSelect(dgGiri.CurrentRowIndex)
                 End If
                 If Idx = -1 Then
