@@ -254,7 +254,7 @@ Public Class frmIncassi
                     sql = "SELECT SUM(Importo) AS Imp FROM Incassi WHERE Annullato = 0 AND Cliente = " & CStr(pDs.Tables("Incassi").Rows(dgIncassi.CurrentRowIndex)("Cliente"))
                     Importo = ChkNull(EseguiSQL(sql, True), 0D)
                     If Importo <> 0 Then
-                        fChiamaAssegni = New frmAssegni(CInt(pDs.Tables("Incassi").Rows(dgIncassi.CurrentRowIndex)("Cliente")), CStr(pDs.Tables("Incassi").Rows(dgIncassi.CurrentRowIndex)("RagioneSociale1")), Importo)
+                        fChiamaAssegni = New frmAssegni(CInt(pDs.Tables("Incassi").Rows(dgIncassi.CurrentRowIndex)("Cliente")), CStr(ChkNull(pDs.Tables("Incassi").Rows(dgIncassi.CurrentRowIndex)("RagioneSociale1"), "")), Importo)
                         fChiamaAssegni.ShowDialog()
                         fChiamaAssegni.Dispose()
                         bAss = False
