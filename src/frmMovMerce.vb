@@ -204,7 +204,7 @@ Public Class frmMovMerce
             dgst.HeaderText = "Causale"
             ' With more than 11 rows, 16 units per scale step are taken off the width. For
             ' example, 280 becomes 248 when XdimColonne is 2.
-            If gDS.Tables("CausaliMM").DefaultView.Count > 11 Then
+            If gDS.Tables("DocMM").DefaultView.Count > 11 Then
                 dgst.Width = (140 * XdimColonne) - (16 * XdimColonne)
             Else
                 dgst.Width = 140 * XdimColonne
@@ -369,7 +369,7 @@ Public Class frmMovMerce
             Select Case ViewAttuale
                 Case TipoView.ElencoMovimenti
                     ' controllo se la riga precedente era selezionata
-                    If dgDocMM.CurrentRowIndex > 0 Then
+                    If dgDocMM.CurrentRowIndex >= 0 Then
                         dgDocMM.UnSelect(dgDocMM.CurrentRowIndex)
                     End If
                     dgDocMM.Select(Idx)
@@ -384,7 +384,7 @@ Public Class frmMovMerce
                     End If
                 Case TipoView.Causali
                     ' controllo se la riga precedente era selezionata
-                    If dgCMM.CurrentRowIndex > 0 Then
+                    If dgCMM.CurrentRowIndex >= 0 Then
                         dgCMM.UnSelect(dgCMM.CurrentRowIndex)
                     End If
                     dgCMM.Select(Idx)
@@ -393,7 +393,7 @@ Public Class frmMovMerce
                     lDesCausaleMM.Text = Trim(ChkNull(dgCMM.Item(Idx, 0), ""))
                 Case TipoView.Agenti
                     ' controllo se la riga precedente era selezionata
-                    If dgAgenti.CurrentRowIndex > 0 Then
+                    If dgAgenti.CurrentRowIndex >= 0 Then
                         dgAgenti.UnSelect(dgAgenti.CurrentRowIndex)
                     End If
                     dgAgenti.Select(Idx)
@@ -559,7 +559,7 @@ Public Class frmMovMerce
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         Finally
             LantaviaPulsantiera1.Abilita()
         End Try
