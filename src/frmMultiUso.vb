@@ -330,22 +330,27 @@ Public Class frmMultiUso
                     Query = "SELECT Anno, Numero, Numeratore FROM Numeratori " & _
                             "WHERE Agente = @Agente AND TipoNumerazione = @TipoNumerazione"
                     cmd = New SqlServerCe.SqlCeCommand(Query, gConn)
-                    cmd.CommandType = CommandType.Text
-                    cmd.Parameters.AddWithValue("@Agente", gAgente)
-                    cmd.Parameters.AddWithValue("@TipoNumerazione", CStr(gTipoDocumento(k).TipoNumerazione))
-                    DReader = cmd.ExecuteReader
+                    DReader = Nothing
+                    Try
+                        cmd.CommandType = CommandType.Text
+                        cmd.Parameters.AddWithValue("@Agente", gAgente)
+                        cmd.Parameters.AddWithValue("@TipoNumerazione", CStr(gTipoDocumento(k).TipoNumerazione))
+                        DReader = cmd.ExecuteReader
 
-                    ' Only the first matching row is used. With no row, the item shows just the
-                    ' description, with blank year and numbers.
-                    If DReader.Read Then
-                        Anno = ChkNull(DReader("Anno"), "")
-                        Numero = ChkNull(DReader("Numero"), "")
-                        Numeratore = ChkNull(DReader("Numeratore"), "")
-                        itm.SubItems.Add(Anno)
-                        itm.SubItems.Add(Numero)
-                        itm.SubItems.Add(Numeratore)
-                    End If
-                    DReader.Close()
+                        ' Only the first matching row is used. With no row, the item shows just the
+                        ' description, with blank year and numbers.
+                        If DReader.Read Then
+                            Anno = ChkNull(DReader("Anno"), "")
+                            Numero = ChkNull(DReader("Numero"), "")
+                            Numeratore = ChkNull(DReader("Numeratore"), "")
+                            itm.SubItems.Add(Anno)
+                            itm.SubItems.Add(Numero)
+                            itm.SubItems.Add(Numeratore)
+                        End If
+                    Finally
+                        If Not DReader Is Nothing Then DReader.Close()
+                        cmd.Dispose()
+                    End Try
                     lvMultiUso.Items.Add(itm)
                 End If
             Next k
