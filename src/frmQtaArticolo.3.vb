@@ -325,7 +325,7 @@ Partial Public Class frmQtaArticolo
             ' AndAlso pStampaPrezzi. pStampaPrezzi is only read when pClDocumento exists, which
             ' matters because an empty document type never creates one here.
             If pPrezzoUnitario = 0 And Not pClDocumento Is Nothing AndAlso pClDocumento.pStampaPrezzi Then
-                If Not (pCausaleRiga = gCausaleRiga(3).TipoRiga) And Not (pTipoDocumento = "E") And pTipoDocumento = "O" Then
+                If Not (pCausaleRiga = gCausaleRiga(3).TipoRiga) And Not (pTipoDocumento = "E") And Not (pTipoDocumento = "O") Then
                     MessageBox.Show("ATTENZIONE" + vbCrLf + vbCrLf + pDesArticolo.Trim + vbCrLf + _
                            "con Prezzo = 0", "Controllo Articolo", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                 End If
@@ -595,7 +595,7 @@ Partial Public Class frmQtaArticolo
         ' As in LoadMe, the AndAlso split means pStampaPrezzi is read only when the price is 0 and
         ' pClDocumento exists.
         If pPrezzoUnitario = 0 And Not pClDocumento Is Nothing AndAlso pClDocumento.pStampaPrezzi Then
-            If Not (pCausaleRiga = gCausaleRiga(3).TipoRiga) And Not (pTipoDocumento = "E") And pTipoDocumento = "O" Then
+            If Not (pCausaleRiga = gCausaleRiga(3).TipoRiga) And Not (pTipoDocumento = "E") And Not (pTipoDocumento = "O") Then
                 MessageBox.Show("ATTENZIONE" + vbCrLf + vbCrLf + pDesArticolo.Trim + vbCrLf + _
                        "con Prezzo = 0", "Controllo Articolo", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             End If
