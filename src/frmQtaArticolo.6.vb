@@ -256,7 +256,7 @@ Partial Public Class frmQtaArticolo
         Call Controllo_CambioSconti(1)
     End Sub
     Private Sub cPercSconto1_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cPercSconto1.LostFocus
-        Call Controllo_CambioSconti(1)
+        If strToDecimal(cPercSconto1.Text.Trim) <> pPercSconto1 Then Call Controllo_CambioSconti(1)
         Call CalcTot()
     End Sub
 
@@ -288,7 +288,7 @@ Partial Public Class frmQtaArticolo
         Call Controllo_CambioSconti(2)
     End Sub
     Private Sub cPercSconto2_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cPercSconto2.LostFocus
-        Call Controllo_CambioSconti(2)
+        If strToDecimal(cPercSconto2.Text.Trim) <> pPercSconto2 Then Call Controllo_CambioSconti(2)
         Call CalcTot()
     End Sub
 
@@ -321,7 +321,7 @@ Partial Public Class frmQtaArticolo
 
     End Sub
     Private Sub cPercSconto3_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cPercSconto3.LostFocus
-        Call Controllo_CambioSconti(3)
+        If strToDecimal(cPercSconto3.Text.Trim) <> pPercSconto3 Then Call Controllo_CambioSconti(3)
         Call CalcTot()
     End Sub
 
@@ -355,9 +355,12 @@ Partial Public Class frmQtaArticolo
         Call Controllo_CambioPrezzo()
     End Sub
     Private Sub cPrezzoUnitario_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cQuantita.KeyUp, cPercSconto1.KeyUp, cPercSconto2.KeyUp, cPercSconto3.KeyUp, cLotto.KeyUp, cPrezzoUnitario.KeyUp
+        ' Up and Down change the quantity only while the quantity box has focus.
+        If e.KeyCode = Keys.Up And Me.cQuantita.Focused Then Call QtaPiuMeno(True)
+        If e.KeyCode = Keys.Down And Me.cQuantita.Focused Then Call QtaPiuMeno(False)
     End Sub
     Private Sub cPrezzoUnitario_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cPrezzoUnitario.LostFocus
-        Call Controllo_CambioPrezzo()
+        If strToDecimal(cPrezzoUnitario.Text.Trim) <> pPrezzoUnitario Then Call Controllo_CambioPrezzo()
         Call CalcTot()
     End Sub
 
@@ -401,16 +404,9 @@ Partial Public Class frmQtaArticolo
     End Sub
     Private Sub TastoPremuto(ByRef e As System.Windows.Forms.KeyPressEventArgs)
         Dim TP As Integer
-        ' The typed character code is compared against Keys values. Up and Down change the
-        ' quantity only while the quantity box has focus.
+        ' The typed character code is compared against Keys values for Escape and Enter.
         TP = Asc(e.KeyChar)
         Select Case CType(TP, Keys)
-            Case Keys.Up
-                If Me.cQuantita.Focused Then Call QtaPiuMeno(True)
-                e.Handled = True
-            Case Keys.Down
-                If Me.cQuantita.Focused Then Call QtaPiuMeno(False)
-                e.Handled = True
             Case Keys.Escape
                 e.Handled = True
                 cmdCancel_Click(Nothing, System.EventArgs.Empty)
@@ -426,8 +422,6 @@ Partial Public Class frmQtaArticolo
                     e.Handled = True
                     If LantaviaTitolo1.TastieraAttiva Then LantaviaTitolo1.AttivaTastiera()
                 End If
-            Case Keys.Print
-                e.Handled = True
         End Select
     End Sub
 
@@ -474,9 +468,12 @@ Partial Public Class frmQtaArticolo
                         cLotto.Text = AL.lLotto
                     End If
                 Catch Ex As Exception
-
+                    pFromScanner = False
+                    MsgBox(Ex.Message)
+                    cmdConferma.Enabled = True
+                    Exit Sub
                 End Try
-                ' Exceptions in the lot step are discarded, and the row is still saved.
+                ' Exceptions in the lot step are reported, and the row is not saved.
                 Err.Clear()
             End If
         End If
