@@ -129,6 +129,8 @@ Partial Public Class frmQtaArticolo
             MessageBox.Show(lException.Message)
         End Try
 
+        lRst.Dispose()
+
         Return NewArticolo
 
     End Function
@@ -173,7 +175,7 @@ Partial Public Class frmQtaArticolo
             Dim lFilter As String
             lDV = New DataView(gDS.Tables("DocumentiRighe"))
 
-            lFilter = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & pArticolo & " AND Lotto = '" & cLotto.Text.Trim & "' AND TipoRiga = '" & pCausaleRiga & "'"
+            lFilter = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & pArticolo & " AND Lotto = '" & cLotto.Text.Trim.Replace("'", "''") & "' AND TipoRiga = '" & pCausaleRiga & "'"
             ' For row type gCausaleRiga(2), the match also needs TipoOmaggio '2' for items of type
             ' "O" and '1' for all others.
             If pCausaleRiga = gCausaleRiga(2).TipoRiga Then
@@ -285,7 +287,7 @@ Partial Public Class frmQtaArticolo
 
                 lDVBarcode = New DataView(gDS.Tables("Barcodes"))
 
-                lSQL = "Barcode = '" & Barcode & "'"
+                lSQL = "Barcode = '" & Barcode.Replace("'", "''") & "'"
                 lDVBarcode.RowFilter = lSQL
 
                 ' This keeps the screen responsive while the filter is applied.
@@ -314,10 +316,12 @@ Partial Public Class frmQtaArticolo
         ' Se non l'ho trovato ripeto la ricerca nel file Articoli
         If Not lRet Then
 
-            lDV.RowFilter = "Barcode = '" & Barcode & "'"
+            lDV.RowFilter = "Barcode = '" & Barcode.Replace("'", "''") & "'"
             lDV.Sort = "Descrizione"
 
         End If
+
+        lRet = False
 
         If lDV.Count > 0 Then
             Dim I As Integer
