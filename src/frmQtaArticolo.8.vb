@@ -20,7 +20,7 @@ Partial Public Class frmQtaArticolo
     ' Se quantità a zero e riga da modificare --> Cancellazione Riga
     Private Function SalvaRiga() As Boolean
         Try
-            Dim DocumentoRiga As Int16 'Numero stabilito da Database
+            Dim DocumentoRiga As Integer 'Numero stabilito da Database
             Dim DocumentoRigaTrovata As Integer
             Dim RigheRow As System.Data.DataRow
             Dim NumeroRiga As Int16 'Numero riga logico
@@ -122,7 +122,7 @@ Partial Public Class frmQtaArticolo
             dvRighe = New DataView(gDS.Tables("DocumentiRighe"))
 
             With dvRighe
-                .RowFilter = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & pArticolo & " AND Lotto = '" & CodiceLotto & "' AND TipoRiga = '" & Tipo & "'"
+                .RowFilter = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & pArticolo & " AND Lotto = '" & CodiceLotto.Replace("'", "''") & "' AND TipoRiga = '" & Tipo & "'"
                 If dvRighe.Count > 0 Then
                     DocumentoRigaTrovata = Convert.ToInt32(dvRighe.Item(0)("DocumentoRiga"))
                 Else
@@ -155,12 +155,12 @@ Partial Public Class frmQtaArticolo
                 ' not from the highest DocumentoRiga. Example: a last row with NumeroRiga 4 and
                 ' DocumentoRiga 17 gives 18 and 5. Values above 32767 throw OverflowException,
                 ' which the Catch reports before anything is added.
-                DocumentoRiga = Convert.ToInt16(dvRighe.Item(0)("DocumentoRiga")) + 1
+                DocumentoRiga = Convert.ToInt32(dvRighe.Item(0)("DocumentoRiga")) + 1
                 NumeroRiga = Convert.ToInt16(dvRighe.Item(0)("NumeroRiga")) + 1
             Else
                 ' When this document has no rows, numbering continues after the highest
                 ' DocumentoRiga of the other documents in the database.
-                DocumentoRiga = 1 + Main.ChkNull(Main.EseguiSQL("SELECT MAX(DocumentoRiga) FROM DocumentiRighe WHERE DocumentoTesta <> " & pNumDoc, True), CShort(0))
+                DocumentoRiga = 1 + Main.ChkNull(Main.EseguiSQL("SELECT MAX(DocumentoRiga) FROM DocumentiRighe WHERE DocumentoTesta <> " & pNumDoc, True), 0)
                 NumeroRiga = 1
             End If
 
@@ -294,7 +294,7 @@ Partial Public Class frmQtaArticolo
                 Dim iRigaLegame As Integer
 
                 ' The stored PrendiXperY and link are read before the row is overwritten. Below,
-                ' the stored flag, not the new pXperY, decides whether the linked free-goods row
+                ' the stored flag or a new free quantity decides whether the linked free-goods row
                 ' is touched.
                 XperY = Main.ChkNull(dvRighe(0).Item("PrendiXperY"), False)
                 iRigaLegame = Convert.ToInt32(Main.ChkNull(dvRighe(0).Item("DocRigaLegameXperY"), 0D))
@@ -344,9 +344,9 @@ Partial Public Class frmQtaArticolo
                 dvRighe.Item(0)("DesTipoRiga") = DesTipoRiga
                 dvRighe.Item(0)("CodiceFornitore") = pCodiceFornitore
 
-                ' Only rows already saved with PrendiXperY manage a linked free-goods row. For any
-                ' other row, the edit ends with the fields set above.
-                If XperY Then
+                ' Rows already saved with PrendiXperY, or now yielding a free quantity, manage a
+                ' linked free-goods row. For any other row, the edit ends with the fields set above.
+                If XperY OrElse pTotaliRiga.O_Qta > 0 Then
 
                     If dvRighe Is Nothing Then
                         dvRighe = New DataView(gDS.Tables("DocumentiRighe"))
@@ -498,13 +498,14 @@ Partial Public Class frmQtaArticolo
             Else
                 Resp = MessageBox.Show("Confermando quantità zero la riga verrà eliminata?", "Attenzione", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2)
                 If Resp = Windows.Forms.DialogResult.Yes Then
+                    Dim NumeroRigaCanc As Integer = Convert.ToInt32(dvRighe(i)("NumeroRiga"))
                     dvRighe(i).Delete()
                     ' A deleted row drops out of a DataView with the default row state filter, so
                     ' the renumbering loop never touches it.
                     dvRighe.RowFilter = ""
                     dvRighe.Sort = "NumeroRiga ASC"
                     For i = 0 To dvRighe.Count - 1
-                        If Convert.ToInt32(dvRighe(i)("NumeroRiga")) > pDocumentoRiga Then
+                        If Convert.ToInt32(dvRighe(i)("NumeroRiga")) > NumeroRigaCanc Then
                             dvRighe(i)("NumeroRiga") = Convert.ToInt32(dvRighe(i)("NumeroRiga")) - 1
                         End If
                     Next
@@ -597,6 +598,7 @@ Partial Public Class frmQtaArticolo
         frmTemp.DesArticolo = pDesArticolo
 
         frmTemp.ShowDialog()
+        frmTemp.Dispose()
         cQuantita.Focus()
     End Sub
 
@@ -649,7 +651,7 @@ Partial Public Class frmQtaArticolo
         Dim dvRighe As New DataView(gDS.Tables("DocumentiRighe"))
 
         With dvRighe
-            .RowFilter = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & pArticolo & " AND Lotto='" & pLotto & "'"
+            .RowFilter = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & pArticolo & " AND Lotto='" & Replace(pLotto, "'", "''") & "'"
             If dvRighe.Count > 0 Then
                 MessageBox.Show("ERRORE selezione lotto già in documento!", "Controllo Articolo", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                 If dvRighe IsNot Nothing Then dvRighe.Dispose()
