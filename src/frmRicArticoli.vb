@@ -1130,14 +1130,18 @@ Public Class frmRicArticoli
                 ' Seleziona il lotto corretto
                 If LetturaBarcode AndAlso pBC.Lotto <> "" Then
                     If AggiuntaFiltro > "" Then
-                        Me.pDv.RowFilter = AggiuntaFiltro & " AND Lotto = '" & pBC.Lotto & "'"
+                        Me.pDv.RowFilter = AggiuntaFiltro & " AND Lotto = '" & pBC.Lotto.Replace("'", "''") & "'"
                     Else
-                        Me.pDv.RowFilter = "Lotto = '" & pBC.Lotto & "'"
+                        Me.pDv.RowFilter = "Lotto = '" & pBC.Lotto.Replace("'", "''") & "'"
                     End If
 
                     If Me.pDv.Count = 0 Then
                         If Me.lDocMagazzino Then
-                            Me.pDv.RowFilter = "Lotto = ''"
+                            If AggiuntaFiltro > "" Then
+                                Me.pDv.RowFilter = AggiuntaFiltro & " AND Lotto = ''"
+                            Else
+                                Me.pDv.RowFilter = "Lotto = ''"
+                            End If
                         Else
                             Me.pDv.RowFilter = AggiuntaFiltro
                         End If
@@ -1173,14 +1177,14 @@ Public Class frmRicArticoli
 
         If idxTBButton = 0 Then
             Me.MI1.Enabled = True
-            If Me.LantaviaPulsantiera1.btnCinque.Enabled Then Me.MI3.Enabled = True ' Reso a magazzino
-            If Me.LantaviaPulsantiera1.btnTre.Enabled Then Me.MI_RV.Enabled = True
-            If Me.LantaviaPulsantiera1.btnSei.Enabled Then Me.MI_RNV.Enabled = True
+            If Me.LantaviaPulsantiera1.btnCinque.Enabled Then Me.MI2.Enabled = True ' Omaggio
+            If Me.LantaviaPulsantiera1.btnTre.Enabled Then Me.MI_SC.Enabled = True
+            If Me.LantaviaPulsantiera1.btnSei.Enabled Then Me.MI_RV.Enabled = True
             If gTipoGestione = "T" Then
                 If Me.LantaviaPulsantiera1.btnSette.Enabled Then Me.MI_RNV.Enabled = True
             End If
 
-            If Me.LantaviaPulsantiera1.btnOtto.Enabled Then Me.MI_SC.Enabled = True
+            If Me.LantaviaPulsantiera1.btnOtto.Enabled Then Me.MI3.Enabled = True
             Me.lbCausale.Text = "Vendita"
             gCausaleScelta = eCausale.Vendita
             Me.StopProcess = False
@@ -1226,7 +1230,7 @@ Public Class frmRicArticoli
                 Me.MI_RV.Enabled = True
                 Me.MI_RNV.Enabled = False
                 If Me.LantaviaPulsantiera1.btnCinque.Enabled Then Me.MI3.Enabled = False
-                If Me.LantaviaPulsantiera1.btnTre.Enabled Then Me.MI_RV.Enabled = False
+                If Me.LantaviaPulsantiera1.btnTre.Enabled Then Me.MI_SC.Enabled = False
                 If Me.LantaviaPulsantiera1.btnSette.Enabled Then Me.MI_RNV.Enabled = False
                 If Me.LantaviaPulsantiera1.btnOtto.Enabled Then Me.MI_SC.Enabled = False
                 Me.lbCausale.Text = "Reso vendibile"
@@ -1238,7 +1242,7 @@ Public Class frmRicArticoli
                 Me.MI_RNV.Enabled = True
                 If Me.LantaviaPulsantiera1.btnCinque.Enabled Then Me.MI3.Enabled = False
                 If Me.LantaviaPulsantiera1.btnTre.Enabled Then Me.MI_RV.Enabled = False
-                If Me.LantaviaPulsantiera1.btnSei.Enabled Then Me.MI_RNV.Enabled = False
+                If Me.LantaviaPulsantiera1.btnSei.Enabled Then Me.MI_RV.Enabled = False
                 If Me.LantaviaPulsantiera1.btnOtto.Enabled Then Me.MI_SC.Enabled = False
                 Me.lbCausale.Text = "Reso non vendibile"
             ElseIf Me.LantaviaPulsantiera1.btnNove.Enabled AndAlso gCausaleScelta = eCausale.VenditaNeutra Then
@@ -1254,13 +1258,13 @@ Public Class frmRicArticoli
                 Me.lbCausale.Text = "Vendita neutra"
             Else
                 Me.MI1.Enabled = True
-                If Me.LantaviaPulsantiera1.btnCinque.Enabled Then Me.MI3.Enabled = True ' Reso a magazzino
-                If Me.LantaviaPulsantiera1.btnTre.Enabled Then Me.MI_RV.Enabled = True
-                If Me.LantaviaPulsantiera1.btnSei.Enabled Then Me.MI_RNV.Enabled = True
+                If Me.LantaviaPulsantiera1.btnCinque.Enabled Then Me.MI2.Enabled = True ' Omaggio
+                If Me.LantaviaPulsantiera1.btnTre.Enabled Then Me.MI_SC.Enabled = True
+                If Me.LantaviaPulsantiera1.btnSei.Enabled Then Me.MI_RV.Enabled = True
                 If gTipoGestione = "T" Then
                     If Me.LantaviaPulsantiera1.btnSette.Enabled = True Then Me.MI_RNV.Enabled = True
                 End If
-                If Me.LantaviaPulsantiera1.btnOtto.Enabled Then Me.MI_SC.Enabled = True
+                If Me.LantaviaPulsantiera1.btnOtto.Enabled Then Me.MI3.Enabled = True
                 Me.lbCausale.Text = "Vendita"
                 gCausaleScelta = eCausale.Vendita
             End If
