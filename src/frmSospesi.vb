@@ -280,7 +280,7 @@ Public Class frmSospesi
                 Scd = Ds.Tables("Sospesi").Rows(S)
                 If Convert.ToBoolean(Scd("Annullato")) Then
                     nnIN = 0
-                    sS = "SELECT Importo  " & _
+                    sS = "SELECT SUM(Importo)  " & _
                                 "FROM Incassi " & _
                                 "WHERE AnnoDocumento=" & Convert.ToString(Scd("AnnoDocumento")) & _
                                 " and TipoDocumento='" & Convert.ToString(Scd("TipoDocumento")).Replace("'", "''") & "'" & _
@@ -605,9 +605,10 @@ Public Class frmSospesi
                             dgSospesi.Select(0)
                         Else
                             If pGeneraDocumenti Then
-                                ' This path returns with pInIncasso still True. Only LoadMe resets
-                                ' it.
+                                ' This path clears pInIncasso before returning, since the form
+                                ' may stay open.
                                 ChiamaDocumenti()
+                                pInIncasso = False
                                 Me.LantaviaPulsantiera1.Abilita()
                                 Exit Sub
                             End If
@@ -659,8 +660,9 @@ Public Class frmSospesi
                             dgSospesi.Select(0)
                         Else
                             If pGeneraDocumenti Then ' Da documenti
-                                ' This path also returns with pInIncasso still True.
+                                ' This path also clears pInIncasso before returning.
                                 ChiamaDocumenti()
+                                pInIncasso = False
                                 Me.LantaviaPulsantiera1.Abilita()
                                 Exit Sub
                             End If
