@@ -17,10 +17,11 @@ Public Class frmSplash
       ' The form stays disabled during the checks and the import, so a second start cannot begin
       ' meanwhile.
       Me.Enabled = False
-      SalvaDataSistema()
+      Dim bLogin As Boolean = SalvaOraSistema() AndAlso Ctrl_Utente()
+      If bLogin Then SalvaDataSistema()
       ' AndAlso short-circuits: the login is checked only if the time is valid, and the date
-      ' change only if the login passed. The date is saved before any of these checks.
-      If SalvaOraSistema() AndAlso Ctrl_Utente() AndAlso modDocumenti.Check_CambioData(DTPicker.Value) Then
+      ' change only if the login passed. The date is saved only after the login passed.
+      If bLogin AndAlso modDocumenti.Check_CambioData(DTPicker.Value) Then
         If modDati.ImportazioneDati(Main.gImportPath, "PA" & Main.gCodAgente & ".xip", Main.gRicreaDBPreImport) Then
           ' The connection is closed before WarmBoot, which runs only when the import returns
           ' True.
