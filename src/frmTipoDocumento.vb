@@ -568,6 +568,7 @@ Public Class frmTipoDocumento
             ' devo aggiornare lo sort perchè cambia la posizione del documento !!!
             dv_DocTest2.Sort = "DocumentoTesta ASC"
             vds = dv_DocTest2
+            pDS = vds
             dgDocumenti.DataSource = vds
             If vCurrentRowIndex > -1 Then dgDocumenti.UnSelect(vCurrentRowIndex)
             ' With an ascending sort on DocumentoTesta, the new document is expected on the last
