@@ -59,7 +59,7 @@ Module modBlueTooth
                     ' starts with InputName (case ignored) wins. For example, "PRN" matches
                     ' "prn-01".
                     For i = 0 To BTDevices.GetUpperBound(0)
-                        If BTDevices(i).DeviceName.ToUpper.StartsWith(InputName.ToUpper) Then
+                        If Not BTDevices(i).DeviceName Is Nothing AndAlso BTDevices(i).DeviceName.ToUpper.StartsWith(InputName.ToUpper) Then
                             If StampeGV Then
                                 GV_BTPrinter_MacAddress = BTDevices(i).MacAddress
                                 PrinterMacAddress = GV_BTPrinter_MacAddress
@@ -83,7 +83,8 @@ Module modBlueTooth
             If SetOK Then
                 Last_BTPrinter_MacAddress = PrinterMacAddress
             Else
-                ' Last_BTPrinter_MacAddress is left unchanged here, so the next call tries again.
+                ' Last_BTPrinter_MacAddress is cleared here, so the next call sets the favourite again.
+                Last_BTPrinter_MacAddress = ""
                 ResetFavoriteBTPrinter()
             End If
 
