@@ -296,9 +296,9 @@ Module modForms
                 ' not rethrown.
                 Main.CloseDBConnection()
                 ' frmTrasfer is not cached: a new instance is made and disposed for each transfer.
-                Dim ftrasfer As New frmTrasfer()
-                ftrasfer.Lancia(fTipoCOM, fMyDocument, fMyFilename)
-                ftrasfer.Dispose()
+                Using ftrasfer As New frmTrasfer()
+                    ftrasfer.Lancia(fTipoCOM, fMyDocument, fMyFilename)
+                End Using
             Catch ex As Exception
                 MessageBox.Show("Errore non previsto in frmTrasfer. Errore: " & ex.Message)
             Finally
