@@ -21,10 +21,10 @@ Partial Module Stampe
         Dim iR As Integer
 
         Dim tVoce As String
-        Dim cTotIN As Single
-        Dim cTotTicket As Single
-        Dim cTotNS As Single
-        Dim cTotal As Single
+        Dim cTotIN As Decimal
+        Dim cTotTicket As Decimal
+        Dim cTotNS As Decimal
+        Dim cTotal As Decimal
 
         Try
 
@@ -73,9 +73,9 @@ Partial Module Stampe
                 pTesta = pTesta.Replace("&TOTIN", Sql)
                 Sql = sWrite(ChkNull(dsDati.Tables("Incasso").Rows(0)("IncassoTicket"), 0), "N", 8, "####0.00")
                 pTesta = pTesta.Replace("&TOTTICKET", Sql)
-                ' Totals are kept as Single for the footer arithmetic.
-                cTotIN = CSng(ChkNull(dsDati.Tables("Incasso").Rows(0)("Incasso"), 0))
-                cTotTicket = CSng(ChkNull(dsDati.Tables("Incasso").Rows(0)("IncassoTicket"), 0))
+                ' Totals are kept as Decimal for the footer arithmetic.
+                cTotIN = CDec(ChkNull(dsDati.Tables("Incasso").Rows(0)("Incasso"), 0))
+                cTotTicket = CDec(ChkNull(dsDati.Tables("Incasso").Rows(0)("IncassoTicket"), 0))
             Else
                 pTesta = pTesta.Replace("&TOTIN", "0,00")
                 pTesta = pTesta.Replace("&TOTTICKET", "0,00")
@@ -85,7 +85,7 @@ Partial Module Stampe
             If dsDati.Tables.Contains("NotaSpese") AndAlso dsDati.Tables("NotaSpese").Rows.Count > 0 Then
                 Sql = sWrite(ChkNull(dsDati.Tables("NotaSpese").Rows(0)("TotSpese"), 0), "N", 8, "####0.00")
                 pTesta = pTesta.Replace("&TOTNS", Sql)
-                cTotNS = CSng(ChkNull(dsDati.Tables("NotaSpese").Rows(0)("TotSpese"), 0))
+                cTotNS = CDec(ChkNull(dsDati.Tables("NotaSpese").Rows(0)("TotSpese"), 0))
             Else
                 pTesta = pTesta.Replace("&TOTNS", "0,00")
                 cTotNS = 0
@@ -139,61 +139,61 @@ Partial Module Stampe
                 ' A null count is treated as 0. For example, Num500 = 3 prints 1500.00.
                 Sql = sWrite(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num500"), 0) * 500, "N", 8, "####0.00")
                 pPiede = pPiede.Replace("&T500", Sql)
-                cTotal = CSng(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num500"), 0) * 500)
+                cTotal = CDec(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num500"), 0) * 500)
                 ' 200
                 Sql = ChkNull(dsDati.Tables("Distinta").Rows(0)("Num200"), "0")
                 pPiede = pPiede.Replace("&P200", Sql)
                 Sql = sWrite(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num200"), 0) * 200, "N", 8, "####0.00")
                 pPiede = pPiede.Replace("&T200", Sql)
-                cTotal += CSng(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num200"), 0) * 200)
+                cTotal += CDec(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num200"), 0) * 200)
                 ' 100
                 Sql = ChkNull(dsDati.Tables("Distinta").Rows(0)("Num100"), "0")
                 pPiede = pPiede.Replace("&P100", Sql)
                 Sql = sWrite(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num100"), 0) * 100, "N", 8, "####0.00")
                 pPiede = pPiede.Replace("&T100", Sql)
-                cTotal += CSng(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num100"), 0) * 100)
+                cTotal += CDec(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num100"), 0) * 100)
                 ' 50
                 Sql = ChkNull(dsDati.Tables("Distinta").Rows(0)("Num50"), "0")
                 pPiede = pPiede.Replace("&P50", Sql)
                 Sql = sWrite(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num50"), 0) * 50, "N", 8, "####0.00")
                 pPiede = pPiede.Replace("&T50", Sql)
-                cTotal += CSng(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num50"), 0) * 50)
+                cTotal += CDec(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num50"), 0) * 50)
                 ' 20
                 Sql = ChkNull(dsDati.Tables("Distinta").Rows(0)("Num20"), "0")
                 pPiede = pPiede.Replace("&P20", Sql)
                 Sql = sWrite(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num20"), 0) * 20, "N", 8, "####0.00")
                 pPiede = pPiede.Replace("&T20", Sql)
-                cTotal += CSng(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num20"), 0) * 20)
+                cTotal += CDec(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num20"), 0) * 20)
                 ' 10
                 Sql = ChkNull(dsDati.Tables("Distinta").Rows(0)("Num10"), "0")
                 pPiede = pPiede.Replace("&P10", Sql)
                 Sql = sWrite(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num10"), 0) * 10, "N", 8, "####0.00")
                 pPiede = pPiede.Replace("&T10", Sql)
-                cTotal += CSng(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num10"), 0) * 10)
+                cTotal += CDec(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num10"), 0) * 10)
                 ' 5
                 Sql = ChkNull(dsDati.Tables("Distinta").Rows(0)("Num5"), "0")
                 pPiede = pPiede.Replace("&P5", Sql)
                 Sql = sWrite(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num5"), 0) * 5, "N", 8, "####0.00")
                 pPiede = pPiede.Replace("&T5", Sql)
-                cTotal += CSng(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num5"), 0) * 5)
+                cTotal += CDec(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num5"), 0) * 5)
                 ' 2
                 Sql = ChkNull(dsDati.Tables("Distinta").Rows(0)("Num2"), "0")
                 pPiede = pPiede.Replace("&P2", Sql)
                 Sql = sWrite(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num2"), 0) * 2, "N", 8, "####0.00")
                 pPiede = pPiede.Replace("&T2", Sql)
-                cTotal += CSng(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num2"), 0) * 2)
+                cTotal += CDec(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num2"), 0) * 2)
                 ' 1
                 Sql = ChkNull(dsDati.Tables("Distinta").Rows(0)("Num1"), "0")
                 pPiede = pPiede.Replace("&P1", Sql)
                 Sql = sWrite(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num1"), 0) * 1, "N", 8, "####0.00")
                 pPiede = pPiede.Replace("&T1", Sql)
-                cTotal += CSng(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num1"), 0) * 1)
+                cTotal += CDec(ChkNull(dsDati.Tables("Distinta").Rows(0)("Num1"), 0) * 1)
                 ' moneta
                 Sql = ChkNull(dsDati.Tables("Distinta").Rows(0)("Moneta"), "0")
                 Sql = sWrite(ChkNull(dsDati.Tables("Distinta").Rows(0)("Moneta"), 0), "N", 8, "####0.00")
                 pPiede = pPiede.Replace("&T0", Sql)
                 ' Coins are stored as an amount, not as a count, so they are not multiplied.
-                cTotal += CSng(ChkNull(dsDati.Tables("Distinta").Rows(0)("Moneta"), 0))
+                cTotal += CDec(ChkNull(dsDati.Tables("Distinta").Rows(0)("Moneta"), 0))
             Else
                 ' Nessuna distinta
                 pPiede = pPiede.Replace("&NDIS", " ")
@@ -230,7 +230,7 @@ Partial Module Stampe
 
             If dsDati.Tables.Contains("Assegni") AndAlso dsDati.Tables("Assegni").Rows.Count > 0 Then
                 ' Cheques count toward cash held, together with notes and coins.
-                cTotal += CSng(ChkNull(dsDati.Tables("Assegni").Rows(0)("Incasso"), 0))
+                cTotal += CDec(ChkNull(dsDati.Tables("Assegni").Rows(0)("Incasso"), 0))
                 ' The cheque count is the row count of the detail query, which uses the same
                 ' filter as the sum.
                 Sql = dsDati.Tables("NumAssegni").Rows.Count.ToString
