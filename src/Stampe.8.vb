@@ -298,6 +298,7 @@ Partial Module Stampe
                     For i = 0 To ds.Tables("Numeratori").Rows.Count - 1
                         'assegno il template originale della sequenza da leggere
                         tempstring = prompt.Trim
+                        If Not (tempstring.IndexOf("&PRE") < tempstring.IndexOf("&NUM")) Then tempstring = tempstring.Replace("/", "")
 
                         '-----------------------------------------------------------------------sostituisco desdoc
                         stRecord = sWrite(ChkNull(ds.Tables("Numeratori").Rows(i)("Descrizione"), ""), _
@@ -328,10 +329,8 @@ Partial Module Stampe
                             tempstring = tempstring.Replace("&NUM", stRecord)
                         Else
                             tempstring = tempstring.Replace("&PRE", "")
-                            ' This strips every "/" in the row, including any that came from
-                            ' Descrizione or Anno, because those are already substituted above.
-                            ' The only slash left is the one built into the value below.
-                            tempstring = tempstring.Replace("/", "")
+                            ' The template's slashes were removed when the row was started,
+                            ' before Descrizione and Anno were filled, so those keep theirs.
                             stRecord = Trim(ChkNull(ds.Tables("Numeratori").Rows(i)("Numero"), "")) + "/" + Trim(ChkNull(ds.Tables("Numeratori").Rows(i)("Numeratore"), ""))
                             stRecord = sWrite(stRecord, _
                                               "A", 18)
