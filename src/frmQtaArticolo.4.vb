@@ -362,7 +362,7 @@ Partial Public Class frmQtaArticolo
             Dim sRowFilter As String
             ' A new line must not duplicate an existing one with the same article, lot and
             ' causale. Any match aborts with False.
-            sRowFilter = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & pArticolo & " AND Lotto = '" & pLotto & "' AND TipoRiga = '" & pCausaleRiga & "'"
+            sRowFilter = "DocumentoTesta = " & pNumDoc & " AND Articolo = " & pArticolo & " AND Lotto = '" & Replace(pLotto, "'", "''") & "' AND TipoRiga = '" & pCausaleRiga & "'"
             ' gestione lotto
             If pDViewR Is Nothing Then
                 pDViewR = New DataView(Main.gDS.Tables("DocumentiRighe"))
