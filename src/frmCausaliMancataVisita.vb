@@ -124,7 +124,7 @@ Public Class frmCausaliMancataVisita
     Private Sub SelezionaRiga(ByVal Idx As Int32)
 
         If gDS.Tables("CausaliMancataVisita").DefaultView.Count > 0 Then
-            If dgCausaliMancataVisita.CurrentRowIndex > 0 Then
+            If dgCausaliMancataVisita.CurrentRowIndex >= 0 Then
                 dgCausaliMancataVisita.UnSelect(dgCausaliMancataVisita.CurrentRowIndex)
             End If
             dgCausaliMancataVisita.Select(Idx)
