@@ -1047,8 +1047,8 @@ Partial Module Stampe
                         If Trim(Convert.ToString(drDoc("TipoDocumento"))) = "E" Then
                             StampaPrezzidaDoc = True
                             ' When the article-notes flag is 1, Messaggio is read by article code.
-                            ' A value longer than one character must have the form content/pieces
-                            ' with a "/", since both parts are printed in &ACN and &ANB.
+                            ' A value longer than one character has the form content/pieces, printed
+                            ' in &ACN and &ANB; without a "/" the pieces are blank.
                             If gNoteArticoliTelnevex = 1 Then
 
                                 'note articolo nel formato contenuto/numero pezzi
@@ -1061,7 +1061,7 @@ Partial Module Stampe
 
                                     xStrSplit = Split(NoteArticoliNestle, "/")
                                     CNA = xStrSplit(0)
-                                    NBNA = xStrSplit(1)
+                                    NBNA = If(xStrSplit.Length > 1, xStrSplit(1), "")
                                     RigaDoc = RigaDoc.Replace("&ACN", CNA)
                                     RigaDoc = RigaDoc.Replace("&ANB", NBNA)
                                     RigaDoc = RigaDoc.Replace("&ACON", "")

@@ -819,9 +819,9 @@ Partial Module Stampe
                 wApp = sWrite(drDocumentiCNT("CodArticolo"), "A", 10)
 
 
-                ' The article message is split on "/" into two parts for &ACN and &ANB, so a
-                ' non-empty message must contain "/". Each such message counts one more line on
-                ' the page and in cnt2.
+                ' The article message is split on "/" into two parts for &ACN and &ANB; without a
+                ' "/" the second part is blank. Each such message counts one more line on the
+                ' page; cnt2 already has that line from the pre-count.
                 If gNoteArticoliTelnevex = 1 And CliCessati.StringaOCR = "S" Then
 
 
@@ -836,12 +836,15 @@ Partial Module Stampe
 
                         stSplit = Split(appMessaggio, "/")
                         Dim FirstName As String = stSplit(0)
-                        Dim LastName As String = stSplit(1)
+                        Dim LastName As String = If(stSplit.Length > 1, stSplit(1), "")
                         wRigaStampa = wRigaStampa.Replace("&ACN", FirstName)
                         wRigaStampa = wRigaStampa.Replace("&ANB", LastName)
                         wRigaStampa = wRigaStampa.Replace("&AC6", "")
                         pRighe = pRighe + 1
-                        cnt2 = cnt2 + 1
+                    Else
+                        wRigaStampa = wRigaStampa.Replace("&ACN", "")
+                        wRigaStampa = wRigaStampa.Replace("&ANB", "")
+                        wRigaStampa = wRigaStampa.Replace("&AC6", wApp.Substring(0, 6))
                     End If
                 Else
                     wRigaStampa = wRigaStampa.Replace("&ACN", "")
@@ -1019,7 +1022,7 @@ Partial Module Stampe
         pRighe = pRighe + wpDettaglio
         pRighe = pRighe + wAppRecCountJOLLY
         'vai a capo per arrivare a fine pagina.
-        For cnt0 As Integer = pRighe + 1 To gLungCORPO
+        For cnt0 As Integer = pRighe + 1 To wLungCorpo
             pCorpo = pCorpo & vbCrLf
         Next
 

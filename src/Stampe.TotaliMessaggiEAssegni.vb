@@ -75,7 +75,7 @@ Partial Module Stampe
             LoadData.LoadDSTable(ds, sSQL, "IncassoSOSPESI")
 
             ' Assegni
-            sSQL = "SELECT A.Cliente, A.DataIncasso, A.DataAssegno, A.Importo, C.RagioneSociale1, C.RagioneSociale2 FROM Assegni as A INNER JOIN Clienti as C ON C.Cliente = A.Cliente WHERE A.InHost = 0 ORDER BY A.Assegno"
+            sSQL = "SELECT A.Cliente, A.DataIncasso, A.DataAssegno, A.Importo, C.RagioneSociale1, C.RagioneSociale2 FROM Assegni as A LEFT JOIN Clienti as C ON C.Cliente = A.Cliente WHERE A.InHost = 0 ORDER BY A.Assegno"
             LoadData.LoadDSTable(ds, sSQL, "Assegni")
             ' ***************************************************************
 

@@ -164,6 +164,73 @@ Public Class StampeTests
         Assert.DoesNotContain("&", Carta)
     End Sub
 
+    ''' <summary>A cashier's cheque (no customer) is listed among the cheques of the totals summary.</summary>
+    <Fact>
+    Public Sub IlRiepilogoTotaliElencaAncheLAssegnoCircolare()
+        Main.EseguiSQL("INSERT INTO Assegni (Agente, Assegno, Annullato, Cliente, DataIncasso, DataAssegno, Importo, InHost) VALUES (1, 1, 0, 0, '20240312', '20240312', 150, 0)")
+        File.WriteAllText(StampanteFG, "")
+        Using d As New Dialoghi()
+            Assert.True(Stampe.StampaRiepilogo(6))
+            Assert.Empty(d.Messaggi)
+        End Using
+        Dim Carta As String = File.ReadAllText(StampanteFG)
+        Assert.DoesNotContain("NESSUN ASSEGNO", Carta)
+        Assert.Matches("(?m)^12/03/2024 +150,00 ?\r?$", Carta)
+    End Sub
+
+    ''' <summary>Invoice 15/A of InserisciFattura as a document of type Tipo, its rows with no cumulative customer.</summary>
+    Private Sub DocumentoDiTipo(ByVal Tipo As String)
+        Main.EseguiSQL("INSERT INTO TipiDocumento SELECT '" & Tipo & "', Descrizione, TipoNumerazione, GestioneNumerazione, GestioneBarcode, GestioneGiacenze, GestioneCliente, GestioneDataConsegna, GestioneValore, TipoValorizzazione, GestioneIVA, GestionePagamenti, SegnoValore, SegnoScarico, RabboccoCamion, VisibileInElenco, VisualizzaPrezzi, StampaPrezzi, ClienteNuovo, TipoDefault FROM TipiDocumento WHERE TipoDocumento = 'F'")
+        Main.EseguiSQL("UPDATE DocumentiTeste SET TipoDocumento = '" & Tipo & "'")
+        Main.EseguiSQL("UPDATE DocumentiRighe SET CodiceFornitore = '0'")
+        Main.gStampaSaldoCliente = 0
+    End Sub
+
+    ''' <summary>On the pre-printed form (DACOM) the body of an XE delivery note is padded to the XE body length.</summary>
+    <Fact>
+    Public Sub IlModuloPrefincatoPortaIlCorpoDellaBollaXEAllaSuaLunghezza()
+        InserisciFattura()
+        DocumentoDiTipo("X")
+        Main.gTipoStampa = Main.gSTAMPANTE.DACOM
+        Main.gLungCORPO = 30
+        Dim Righe = Function(Lunghezza As Short) As Integer
+                        Main.gLungCORPOXE = Lunghezza
+                        File.WriteAllText(StampanteGV, "")
+                        Using d As New Dialoghi()
+                            Assert.True(Stampe.Stampa("X", 1, 7, True))
+                            Assert.Empty(d.Messaggi)
+                        End Using
+                        Return File.ReadAllLines(StampanteGV).Length
+                    End Function
+        Assert.Equal(8, Righe(20) - Righe(12))
+    End Sub
+
+    ''' <summary>
+    ''' With article notes on, the messages of the articles (content/pieces, or a text without "/")
+    ''' print on the plain form and on the pre-printed one for a customer with the OCR string, and
+    ''' each message line is counted once in the pages stored.
+    ''' </summary>
+    <Fact>
+    Public Sub IMessaggiArticoloDelClienteOCRContanoUnaRigaCiascuno()
+        InserisciFattura()
+        DocumentoDiTipo("E")
+        Main.EseguiSQL("UPDATE DocumentiRighe SET CodiceFornitore = '0001'")
+        Main.EseguiSQL("INSERT INTO ConsegnaCT (Cliente, Annullato, RigaI, RigaII, RigaIII, StringaOCR) VALUES (1, 0, 'Deposito Nord', 'Via Po 2', 'Torino', 'S')")
+        Main.EseguiSQL("UPDATE Articoli SET Messaggio = '6/12' WHERE Articolo = 1")
+        Main.EseguiSQL("UPDATE Articoli SET Messaggio = 'CONF' WHERE Articolo = 2")
+        Main.gNoteArticoliTelnevex = 1
+        ' The body counts 10 lines (OCR string 3, two rows with their message lines 4, consignee block 3): one page of 11.
+        Main.gLungCORPO = 11
+        File.WriteAllText(StampanteGV, "")
+        Using d As New Dialoghi()
+            Assert.True(Stampe.Stampa("E", 1, 7, True))
+            Main.gTipoStampa = Main.gSTAMPANTE.DACOM
+            Assert.True(Stampe.Stampa("E", 1, 7, True))
+            Assert.Empty(d.Messaggi)
+        End Using
+        Assert.Equal(1, Convert.ToInt32(Main.EseguiSQL("SELECT Pagine FROM DocumentiTeste WHERE DocumentoTesta = 1")))
+    End Sub
+
     <Fact>
     Public Sub SenzaStampanteRaggiungibileIlDocumentoNonRisultaStampato()
         InserisciFattura()
