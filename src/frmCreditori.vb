@@ -121,13 +121,13 @@ Public Class frmCreditori
         inBind = False
 
         ' AttivaDisattivaCodice reads this label back: "R.Cod." turns code search on, and then the
-        ' label is swapped. So "D" ends in code search, "C" ends in name search, and the label
-        ' always names the mode the next press selects.
+        ' label is swapped. So "C" ends in code search, as the list is ordered, "D" ends in name
+        ' search, and the label always names the mode the next press selects.
         Select Case gRicercaClientiDefault
             Case "D"
-                LantaviaPulsantiera1.TestoPulsante05 = "R.Cod."
-            Case "C"
                 LantaviaPulsantiera1.TestoPulsante05 = "R.Nome"
+            Case "C"
+                LantaviaPulsantiera1.TestoPulsante05 = "R.Cod."
         End Select
 
         ' Its Finally block calls BindList, which rebinds the grid to a new view of pNomeTabella
@@ -751,6 +751,13 @@ Public Class frmCreditori
     End Sub
 
     Private Sub MessaggiCliente()
+        If pDs.Count <= 0 Then
+            Exit Sub
+        End If
+
+        If dgSospesiTot.CurrentRowIndex < 0 Then
+            Exit Sub
+        End If
         LantaviaPulsantiera1.Disabilita()
         Dim f As frmMessaggiClienti
         Dim Riga As Int16

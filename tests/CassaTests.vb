@@ -92,16 +92,45 @@ Public Class CassaTests
         Return Main.ChkNull(Main.EseguiSQL(Sql), 0D)
     End Function
 
+    ''' <summary>J23: Messag. with no customer listed (a code that none has) does nothing.</summary>
+    <Fact>
+    Public Sub J23_MessaggiSenzaClientiInElenco()
+        Main.gRicercaProgressiva = False
+        Dim Errore As String = Nothing, Righe As Integer = -1
+        Using d As New Dialoghi()
+            d.Quando(Of frmCreditori)(Sub(f) Appena(Function() f.Enabled,
+                                                    Sub()
+                                                        f.cRicerca.Text = "9999"
+                                                        f.btnCerca.PerformClick()
+                                                        Appena(Function() Not f.cTimer.Enabled,
+                                                               Sub()
+                                                                   Righe = CType(f.dgSospesiTot.DataSource, DataView).Count
+                                                                   Try
+                                                                       Premi(f.LantaviaPulsantiera1, f.LantaviaPulsantiera1.btnTre)
+                                                                   Catch ex As Exception
+                                                                       Errore = ex.Message
+                                                                   End Try
+                                                                   f.Close()
+                                                               End Sub)
+                                                    End Sub))
+            Menu(d, 2, 3, 1)
+            Assert.Empty(d.Messaggi)
+        End Using
+        Assert.Equal(0, Righe)
+        Assert.Null(Errore)
+    End Sub
+
     ''' <summary>
     ''' J23: the balance of each customer with open items; Scaduti keeps those with overdue items;
     ''' Sospesi opens the open items of the customer chosen.
     ''' </summary>
     <Fact>
     Public Sub J23_SospesiPerClienteEScaduti()
-        Dim Tutti As String = "", Scaduti As String = "", Aperto As String = ""
+        Dim Tutti As String = "", Scaduti As String = "", Aperto As String = "", Ricerca As String = ""
         Using d As New Dialoghi()
             d.Quando(Of frmCreditori)(Sub(f) Appena(Function() f.Enabled,
                                                     Sub()
+                                                        Ricerca = f.LantaviaPulsantiera1.TestoPulsante05
                                                         Dim Righe = Function() String.Join("|", CType(f.dgSospesiTot.DataSource, DataView).Cast(Of DataRowView).Select(Function(r) r("RagioneSociale1").ToString & " " & r("ImportoS").ToString.Trim))
                                                         Tutti = Righe()
                                                         Premi(f.LantaviaPulsantiera1, f.LantaviaPulsantiera1.btnQuattro)
@@ -117,6 +146,8 @@ Public Class CassaTests
             Menu(d, 2, 3, 1)
             Assert.Empty(d.Messaggi)
         End Using
+        ' Listed by code, as RicercaClientiDefault C asks, and searched by code: the button offers the names.
+        Assert.Equal("R.Nome", Ricerca)
         Assert.Equal("Bar Centrale 205,50|Alimentari Bianchi 43,20", Tutti)
         Assert.Equal("Bar Centrale 125,50", Scaduti)
         Assert.Equal("1001/0|Bar Centrale|2|Totale sospesi " & 205.5D.ToString("C"), Aperto)
