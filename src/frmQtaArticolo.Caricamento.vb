@@ -164,9 +164,9 @@ Partial Public Class frmQtaArticolo
             Else
                 ' Modifica di una riga
                 Call GestioneLottiModifica()
-                ' For an edited row the lot combo is fixed to the row's item and locked.
+                ' For an edited row the lot combo is fixed to the row's lot and locked.
                 ' AttivaForm(True) is used so the stored item message is not shown again.
-                cbLotti.SelectedValue = Me.Articolo
+                If pGestioneLotto = 1 Then cbLotti.SelectedIndex = Lotti.FindIndex(Function(l) l.lLotto.Trim = Trim(Me.Lotto))
                 cbLotti.Enabled = False
                 LoadMe = AttivaForm(True)
             End If

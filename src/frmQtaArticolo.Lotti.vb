@@ -66,9 +66,10 @@ Partial Public Class frmQtaArticolo
                 cbLotti.DataSource = Lotti
                 cbLotti.DisplayMember = "Descrizione"
                 cbLotti.ValueMember = "lArticolo"
-                ' VB treats Nothing as "", so this is true only for a non-empty lot.
+                ' VB treats Nothing as "", so this is true only for a non-empty lot. Every entry
+                ' of the article has its id as value, so the current lot is picked by its code.
                 If Lotto > "" Then
-                    cbLotti.SelectedValue = Articolo
+                    cbLotti.SelectedIndex = Lotti.FindIndex(Function(l) l.lLotto.Trim = Lotto.Trim)
                 End If
 
                 ' Confirm stays disabled here and is not re-enabled in this method.
@@ -122,7 +123,7 @@ Partial Public Class frmQtaArticolo
                 cbLotti.DisplayMember = "Descrizione"
                 cbLotti.ValueMember = "lArticolo"
                 If Lotto > "" Then
-                    cbLotti.SelectedValue = Articolo
+                    cbLotti.SelectedIndex = Lotti.FindIndex(Function(l) l.lLotto.Trim = Lotto.Trim)
                 End If
 
                 cmdConferma.Enabled = False

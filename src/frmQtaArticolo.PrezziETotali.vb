@@ -327,14 +327,17 @@ Partial Public Class frmQtaArticolo : Inherits System.Windows.Forms.Form
                             End If
 
                         Else
-                            ' Below the threshold, the customer price and the three percentages
-                            ' always return to the loaded values. Reasons and types are restored,
-                            ' and the campaign's code dropped, only if the operator has not
-                            ' changed price or discount.
+                            ' Below the threshold, the customer price always returns to the
+                            ' loaded value, and the three percentages do unless the operator has
+                            ' changed a discount. Reasons and types are restored, and the
+                            ' campaign's code dropped, only if the operator has not changed price
+                            ' or discount.
                             pPrezzoCLI = PS.Prezzo
-                            pPercSconto1 = PS.Sconto1
-                            pPercSconto2 = PS.Sconto2
-                            pPercSconto3 = PS.Sconto3
+                            If Not pScontoModificato Then
+                                pPercSconto1 = PS.Sconto1
+                                pPercSconto2 = PS.Sconto2
+                                pPercSconto3 = PS.Sconto3
+                            End If
                             If Not (pPrezzoModificato Or pScontoModificato) Then
                                 pCampagnaSconto = ""
                                 pCausaleSconto1 = PS.CausaleSconto1

@@ -459,7 +459,7 @@ Partial Public Class frmQtaArticolo
                 Return False
             End If
 
-            If pNumDecimali = 0 And cQuantita2.Text.IndexOf(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator) >= 0 Then                       ' Valore decimale non consentito
+            If pNumDecimali2 = 0 And cQuantita2.Text.IndexOf(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator) >= 0 Then                       ' Valore decimale non consentito
                 MsgBox("La seconda quantità deve contenere valori interi!", MsgBoxStyle.Exclamation, "Attenzione")
                 cQuantita2.Text = FormatQta(0)
                 cQuantita2.SelectAll()

@@ -230,6 +230,40 @@ Public Class VenditeTests
         End Using
     End Sub
 
+    ''' <summary>A row of biscuits of the second of their two lots, opened again from the stored document, shows its own lot.</summary>
+    <Fact>
+    Public Sub ModificaDellaRigaMostraIlSuoLotto()
+        Main.gAbilitaTastoModificaDocumento = True
+        Main.gModificaDocumentoStampato = True
+        Main.gGestioneLotti = 1
+        DocumentoSalvato()
+        Valore("INSERT INTO Progressivi (Articolo, Lotto, QtaIniziale, QtaDisponibile, QtaCarico, QtaRiordino) VALUES (3, 'L270101', 10, 10, 10, 0)")
+        Valore("UPDATE DocumentiRighe SET Articolo = 3, Lotto = 'L270101'")
+        Dim Mostrato As String = Nothing
+        Using d As New Dialoghi(DialogResult.No, DialogResult.No)
+            d.Quando(Of frmTipoDocumento)(Sub(f) Premi(f, Sub()
+                                                              Pulsante(f.LantaviaPulsantiera1, 3)
+                                                              Pulsante(f.LantaviaPulsantiera1, 1)
+                                                          End Sub))
+            d.Quando(Of frmDocumentiRighe)(Sub(f) Premi(f, Sub()
+                                                               Pulsante(f.LantaviaPulsantiera1, 4)
+                                                               Pulsante(f.LantaviaPulsantiera1, 1)
+                                                           End Sub))
+            d.Quando(Of frmQtaArticolo)(Sub(f)
+                                            f.cQuantita.Text = "8"
+                                            Premi(f, Sub()
+                                                         Mostrato = f.cbLotti.Text
+                                                         f.cmdConferma.PerformClick()
+                                                     End Sub)
+                                        End Sub)
+            d.Quando(Of frmConfermaDocumento)(Sub(f) Premi(f, AddressOf f.cmdConferma.PerformClick))
+            d.Quando(Of frmMSG)(Sub(f) f.cmdNO.PerformClick())
+            Documenti(2)
+        End Using
+        Assert.StartsWith("L270101", Mostrato)
+        Assert.Equal({"3", "L270101"}, PacchettoSede.Testi(PacchettoSede.Riga("SELECT * FROM DocumentiRighe"), "Articolo", "Lotto"))
+    End Sub
+
     ''' <summary>
     ''' A row deleted (Elim.) from a stored document opened with Mod.D. is gone once the screen is
     ''' left and the sale confirmed; the document keeps its other row.
@@ -349,21 +383,24 @@ Public Class VenditeTests
         Assert.Equal({1D, 4D}, PacchettoSede.Numeri(r, "Articolo", "Quantita1"))
     End Sub
 
-    ''' <summary>A GS1-128 read (GTIN and lot) finds the biscuits by their barcode and picks the lot.</summary>
-    <Fact>
-    Public Sub LetturaGS1ConLottoScegliIlLotto()
+    ''' <summary>A GS1-128 read (GTIN and lot) finds the biscuits by their barcode and picks the lot read, of the two they have.</summary>
+    <Theory>
+    <InlineData("L261201")>
+    <InlineData("L270101")>
+    Public Sub LetturaGS1ConLottoScegliIlLotto(ByVal Lotto As String)
         Main.gScanner = True
         Main.gGestioneLotti = 1
+        Valore("INSERT INTO Progressivi (Articolo, Lotto, QtaIniziale, QtaDisponibile, QtaCarico, QtaRiordino) VALUES (3, 'L270101', 10, 10, 10, 0)")
         Using d As New Dialoghi(DialogResult.No, DialogResult.No)
             d.Quando(Of frmRicArticoli)(Sub(f) Premi(f, Sub()
-                                                            Leggi(f.cRicerca, "W 010800555500001110L261201")
+                                                            Leggi(f.cRicerca, "W 010800555500001110" & Lotto)
                                                             DopoLaLettura(f)
                                                         End Sub))
             Quantita1(d, "5")
             Conferma(d)
             Documenti(2)
         End Using
-        Assert.Equal({"3", "L261201"}, PacchettoSede.Testi(PacchettoSede.Riga("SELECT * FROM DocumentiRighe"), "Articolo", "Lotto"))
+        Assert.Equal({"3", Lotto}, PacchettoSede.Testi(PacchettoSede.Riga("SELECT * FROM DocumentiRighe"), "Articolo", "Lotto"))
     End Sub
 
     <Fact>
@@ -391,6 +428,36 @@ Public Class VenditeTests
         End Using
         Assert.Equal("BISC01,CAF250", Articoli)
         Assert.Equal(0, Convert.ToInt32(Valore("SELECT COUNT(*) FROM DocumentiTeste")))
+    End Sub
+
+    ''' <summary>The coffee sold in PZ (no decimals) and, as second unit, in KG with 3 decimals: a decimal second quantity is taken.</summary>
+    <Fact>
+    Public Sub SecondaQuantitaConIDecimaliDellaSecondaUnita()
+        Valore("UPDATE Articoli SET UnitaMisura2 = 'KG', NumDecimali2 = 3 WHERE Articolo = 2")
+        Using d As New Dialoghi(DialogResult.No, DialogResult.No, DialogResult.No)
+            d.Quando(Of frmRicArticoli)(Sub(f) Premi(f, Sub()
+                                                            Pulsante(f.LantaviaPulsantiera1, 10)
+                                                            f.cRicerca.Text = "CAF250"
+                                                            f.btnCerca.PerformClick()
+                                                            Pulsante(f.LantaviaPulsantiera1, 1)
+                                                        End Sub))
+            d.Quando(Of frmQtaArticolo)(Sub(f)
+                                            f.cQuantita.Text = "4"
+                                            f.cQuantita2.Text = "1,5"
+                                            ' A refused quantity is typed again as a whole one, so the sale goes on.
+                                            Premi(f, Sub()
+                                                         f.cmdConferma.PerformClick()
+                                                         If f.Visible Then
+                                                             f.cQuantita2.Text = "2"
+                                                             f.cmdConferma.PerformClick()
+                                                         End If
+                                                     End Sub)
+                                        End Sub)
+            Conferma(d)
+            Documenti(2)
+            Assert.DoesNotContain(d.Messaggi, Function(m) m.Contains("seconda quantità"))
+        End Using
+        Assert.Equal({1.5D}, PacchettoSede.Numeri(PacchettoSede.Riga("SELECT * FROM DocumentiRighe"), "Quantita2"))
     End Sub
 
     <Fact>
@@ -423,12 +490,13 @@ Public Class VenditeTests
     ''' <summary>
     ''' J18: the discount campaign PROINV (coffee -10 % from 6) goes with its code to a new row of
     ''' 40 of customer 2, after his head discount (2,50 %, stored as shown), and not to a row of 2; a
-    ''' discount typed on the row wins over the campaign.
+    ''' discount typed on the row wins over the campaign, and stays on a row below its minimum.
     ''' </summary>
     <Theory>
     <InlineData("40", Nothing, 2.5, 10.0, "PROINV")>
     <InlineData("2", Nothing, 2.5, 0.0, "")>
     <InlineData("40", "5", 5.0, 0.0, "")>
+    <InlineData("2", "5", 5.0, 0.0, "")>
     Public Sub CampagnaScontoSullaNuovaRiga(ByVal Quantita As String, ByVal Digitato As String, ByVal Sconto1 As Double, ByVal Sconto2 As Double, ByVal Campagna As String)
         Dim Mostrato As String = Nothing
         Using d As New Dialoghi(DialogResult.No, DialogResult.No)
