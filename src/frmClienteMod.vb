@@ -684,7 +684,17 @@ Public Class frmClienteMod
                         "SabatoChiuso = " & SQLBoolean(cSabChiuso.Checked) & ", " & _
                         "DomenicaChiuso = " & SQLBoolean(cDomChiuso.Checked) & _
                         " WHERE Cliente = " & pCliID
-                Main.EseguiSQL(sSql, True)
+                ' A client loaded without a ClientiAltro row (the load joins it outer) gets an
+                ' empty one, and the update is run again to fill it.
+                If Object.Equals(Main.EseguiSQL(sSql, True), 0) Then
+                    Dim cmdAltro As SqlCeCommand = gConn.CreateCommand
+                    cmdAltro.CommandText = "INSERT INTO ClientiAltro (Agente, Cliente) VALUES (@Agente, @Cliente)"
+                    cmdAltro.Parameters.AddWithValue("@Agente", gAgente)
+                    cmdAltro.Parameters.AddWithValue("@Cliente", pCliID)
+                    cmdAltro.ExecuteNonQuery()
+                    cmdAltro.Dispose()
+                    Main.EseguiSQL(sSql, True)
+                End If
             Catch ex As Exception
                 pRes = False
                 MsgBox("Problemi con l'update di ClientiAltro: " & ex.Message)

@@ -222,6 +222,23 @@ Public Class ClientiTests
         Assert.Equal({"Bar Centrale", "True", "False", "False"}, Testi(r, "RagioneSociale1", "Modificato", "Nuovo", "InHost"))
     End Sub
 
+    ''' <summary>A head-office customer with no ClientiAltro row gets one, with the data typed.</summary>
+    <Fact>
+    Public Sub ModificaDelClienteSenzaAltriDati()
+        Sede()
+        Main.EseguiSQL("DELETE FROM ClientiAltro WHERE Cliente = 1")
+        Using d As New Dialoghi(DialogResult.Yes)
+            Pronta(Of frmClienteMod)(d, Function(f) f.Enabled AndAlso f.cRagioneSociale1.Text <> "",
+                                     Sub(f)
+                                         f.cTelefono2.Text = "0461 999999"
+                                         f.LantaviaPulsantiera1.btnDue.PerformClick()
+                                     End Sub)
+            Clienti(d, Sub(f) f.MI4.PerformClick())
+            Assert.Equal({"Vuoi modificare il cliente con questi dati?"}, d.Messaggi)
+        End Using
+        Assert.Equal({"0461 999999"}, Testi(Riga("SELECT * FROM ClientiAltro WHERE Cliente = 1"), "Telefono2"))
+    End Sub
+
     <Fact>
     Public Sub EliminaSoloIlNuovoCliente()
         Sede()
