@@ -282,7 +282,8 @@ Friend Module RAS
     ''' Dials the phonebook entry szRasConnection with the given credentials and waits for it to
     ''' reach RASCS_Connected. Returns 0 and sets hRasConnection on success. Otherwise it
     ''' returns a RAS error code (or -1 if the status cannot be read), 9000 when RasDial fails
-    ''' without a handle, 9001 when RasDial returns 0 without a handle, or 9002 on an exception.
+    ''' without a handle, 9001 when RasDial returns 0 without a handle, 9002 on an exception, or
+    ''' 9003 when the connection is still in progress after the polls.
     ''' A Nothing argument throws in GetBytes, before the Try, so it reaches the caller.
     ''' </summary>
     Friend Function Dial(ByVal szRasConnection As String, ByVal szUsername As String, ByVal szPassword As String, ByRef hRasConnection As IntPtr) As Int32
@@ -307,6 +308,10 @@ Friend Module RAS
         rasDialParamSize += System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * DNLEN
 
         Dim rasDialParamPtr As IntPtr = Marshal.AllocHGlobal(rasDialParamSize)
+        ' As in RasConnectStatus, dwSize holds the full buffer size and is copied into the buffer
+        ' for the API to check.
+        rasDialParam.dwSize = rasDialParamSize
+        System.Runtime.InteropServices.Marshal.StructureToPtr(rasDialParam, rasDialParamPtr, False)
 
         Dim array_bytes As Byte()
         Dim data_char As Char()
@@ -345,13 +350,14 @@ Friend Module RAS
 
         ' The entry name goes at offset 4. Each step below adds a whole field length, so with
         ' 2-byte chars the fields start at 46 (phone), 304 (callback), 402 (user), 916
-        ' (password) and 1430 (domain).
+        ' (password) and 1430 (domain). The empty phone, callback and domain fields get their
+        ' terminator, since the buffer is not cleared.
         System.Runtime.InteropServices.Marshal.Copy(szData_Char, 0, P, szData_Char.Length)
         P = New IntPtr(P.ToInt32 + (System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * RAS_MaxEntryName))
-        System.Runtime.InteropServices.Marshal.Copy("".ToCharArray, 0, P, "".Length)
+        System.Runtime.InteropServices.Marshal.Copy(New Char() {Chr(0)}, 0, P, 1)
         P = New IntPtr(P.ToInt32 + (System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * RAS_MaxPhoneNumber))
 
-        System.Runtime.InteropServices.Marshal.Copy("".ToCharArray, 0, P, "".Length)
+        System.Runtime.InteropServices.Marshal.Copy(New Char() {Chr(0)}, 0, P, 1)
         P = New IntPtr(P.ToInt32 + (System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * RAS_MaxCallbackNumber))
 
         System.Runtime.InteropServices.Marshal.Copy(szData_Char1, 0, P, szData_Char1.Length)
@@ -359,7 +365,7 @@ Friend Module RAS
 
         System.Runtime.InteropServices.Marshal.Copy(szData_Char2, 0, P, szData_Char2.Length)
         P = New IntPtr(P.ToInt32 + (System.Runtime.InteropServices.Marshal.SystemDefaultCharSize * PWLEN))
-        System.Runtime.InteropServices.Marshal.Copy("".ToCharArray, 0, P, "".Length)
+        System.Runtime.InteropServices.Marshal.Copy(New Char() {Chr(0)}, 0, P, 1)
 
         Try
 
@@ -400,7 +406,10 @@ Friend Module RAS
 
                         ' The error code is taken from the connection status (dwError), not
                         ' from the RasDial return value.
+                        ' A connection still in progress after the polls has no error yet, so it
+                        ' returns 9003 instead of the 0 of success.
                         Dim lError As Long = RasGetError(hRasConn)
+                        If lError = 0 Then lError = 9003
                         Dim ceErr As String = RasErrorDesc(lError)
 
                         hRasConnection = IntPtr.Zero
