@@ -571,6 +571,7 @@ Public Class LANTAVIAPulsantiera
                 If ElencoPulsanti.Count > 0 Then
                     mPosizionato = False
                     PreparaPulsanti()
+                    MuoviPulsanti(0)
                 End If
                 Exit Sub
             End If
@@ -583,6 +584,7 @@ Public Class LANTAVIAPulsantiera
                 If ElencoPulsanti.Count > 0 Then
                     mPosizionato = False
                     PreparaPulsanti()
+                    MuoviPulsanti(0)
                 End If
             End If
         End If
