@@ -195,24 +195,32 @@ Public Class VenditeTests
         Assert.Equal(0, Convert.ToInt32(Valore("SELECT COUNT(*) FROM DocumentiTeste")))
     End Sub
 
+    ''' <summary>
+    ''' Opens stored DDT 7 with Mod.D. and its row with Mod., on the quantity screen the test set up,
+    ''' then leaves the rows and confirms the sale without printing again.
+    ''' </summary>
+    Private Shared Sub ModificaLaRiga(ByVal d As Dialoghi)
+        d.Quando(Of frmTipoDocumento)(Sub(f) Premi(f, Sub()
+                                                          Pulsante(f.LantaviaPulsantiera1, 3)
+                                                          Pulsante(f.LantaviaPulsantiera1, 1)
+                                                      End Sub))
+        d.Quando(Of frmDocumentiRighe)(Sub(f) Premi(f, Sub()
+                                                           Pulsante(f.LantaviaPulsantiera1, 4)
+                                                           Pulsante(f.LantaviaPulsantiera1, 1)
+                                                       End Sub))
+        d.Quando(Of frmConfermaDocumento)(Sub(f) Premi(f, AddressOf f.cmdConferma.PerformClick))
+        d.Quando(Of frmMSG)(Sub(f) f.cmdNO.PerformClick())
+        Documenti(2)
+    End Sub
+
     <Fact>
     Public Sub ModificaDelDocumentoNonIncassatoNonDiQuelloIncassato()
         Main.gAbilitaTastoModificaDocumento = True
         Main.gModificaDocumentoStampato = True
         DocumentoSalvato()
         Using d As New Dialoghi(DialogResult.No, DialogResult.No)
-            d.Quando(Of frmTipoDocumento)(Sub(f) Premi(f, Sub()
-                                                              Pulsante(f.LantaviaPulsantiera1, 3)
-                                                              Pulsante(f.LantaviaPulsantiera1, 1)
-                                                          End Sub))
-            d.Quando(Of frmDocumentiRighe)(Sub(f) Premi(f, Sub()
-                                                               Pulsante(f.LantaviaPulsantiera1, 4)
-                                                               Pulsante(f.LantaviaPulsantiera1, 1)
-                                                           End Sub))
             Quantita1(d, "8")
-            d.Quando(Of frmConfermaDocumento)(Sub(f) Premi(f, AddressOf f.cmdConferma.PerformClick))
-            d.Quando(Of frmMSG)(Sub(f) f.cmdNO.PerformClick())
-            Documenti(2)
+            ModificaLaRiga(d)
         End Using
         Dim r As DataRow = PacchettoSede.Riga("SELECT * FROM DocumentiRighe")
         Assert.Equal({7D, 2D, 8D}, PacchettoSede.Numeri(r, "DocumentoTesta", "Articolo", "Quantita1"))
@@ -241,14 +249,6 @@ Public Class VenditeTests
         Valore("UPDATE DocumentiRighe SET Articolo = 3, Lotto = 'L270101'")
         Dim Mostrato As String = Nothing
         Using d As New Dialoghi(DialogResult.No, DialogResult.No)
-            d.Quando(Of frmTipoDocumento)(Sub(f) Premi(f, Sub()
-                                                              Pulsante(f.LantaviaPulsantiera1, 3)
-                                                              Pulsante(f.LantaviaPulsantiera1, 1)
-                                                          End Sub))
-            d.Quando(Of frmDocumentiRighe)(Sub(f) Premi(f, Sub()
-                                                               Pulsante(f.LantaviaPulsantiera1, 4)
-                                                               Pulsante(f.LantaviaPulsantiera1, 1)
-                                                           End Sub))
             d.Quando(Of frmQtaArticolo)(Sub(f)
                                             f.cQuantita.Text = "8"
                                             Premi(f, Sub()
@@ -256,9 +256,7 @@ Public Class VenditeTests
                                                          f.cmdConferma.PerformClick()
                                                      End Sub)
                                         End Sub)
-            d.Quando(Of frmConfermaDocumento)(Sub(f) Premi(f, AddressOf f.cmdConferma.PerformClick))
-            d.Quando(Of frmMSG)(Sub(f) f.cmdNO.PerformClick())
-            Documenti(2)
+            ModificaLaRiga(d)
         End Using
         Assert.StartsWith("L270101", Mostrato)
         Assert.Equal({"3", "L270101"}, PacchettoSede.Testi(PacchettoSede.Riga("SELECT * FROM DocumentiRighe"), "Articolo", "Lotto"))
