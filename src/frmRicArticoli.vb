@@ -318,7 +318,6 @@ Public Class frmRicArticoli
                         End If
                         'gestione attivazione campo causale neutra
                         If gUsaCausaleNeutra Then
-                            Me.MI_SC.Text = "Vendita neutra"
                             Me.LantaviaPulsantiera1.btnNove.Enabled = True
                         End If
                         'Gestione attivazione campo reso vendibile o non vendibile

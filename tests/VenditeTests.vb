@@ -362,9 +362,10 @@ Public Class VenditeTests
     <Fact>
     Public Sub RicercaArticoliPerDescrizioneEBarcode()
         Main.gScanner = True
-        Dim Descrizione As String = Nothing
+        Dim Descrizione As String = Nothing, Voce As String = Nothing
         Using d As New Dialoghi(DialogResult.No, DialogResult.No)
             d.Quando(Of frmRicArticoli)(Sub(f) Premi(f, Sub()
+                                                            Voce = f.MI_SC.Text
                                                             Pulsante(f.LantaviaPulsantiera1, 2)
                                                             f.cRicerca.Text = "Biscotti"
                                                             f.btnCerca.PerformClick()
@@ -377,6 +378,8 @@ Public Class VenditeTests
             Documenti(2)
         End Using
         Assert.Equal("BISC01,CAF250", Descrizione)
+        ' Sconto merce and the neutral sale are both on (the INI's defaults): the menu item keeps its own name.
+        Assert.Equal("Sconto merce", Voce)
         Dim r As DataRow = PacchettoSede.Riga("SELECT * FROM DocumentiRighe")
         Assert.Equal({1D, 4D}, PacchettoSede.Numeri(r, "Articolo", "Quantita1"))
     End Sub
