@@ -207,12 +207,14 @@ Friend Module RAS
 
 #Region " STRUCTURES "
 
+    ''' <summary>
+    ''' Header of the status buffer, as rasDialParams is of the dial buffer. The device type and
+    ''' name fields follow it in raw memory, sized by RasConnectStatus and RasGetError.
+    ''' </summary>
     <StructLayout(LayoutKind.Sequential)> Friend Structure RASConnStatus
         Public dwSize As Int32
         Public ConnState As Int32
         Public dwError As Int32
-        Public szDeviceType As Char()
-        Public szDeviceName As Char()
     End Structure
 
     ''' <summary>
@@ -411,6 +413,9 @@ Friend Module RAS
                         Dim lError As Long = RasGetError(hRasConn)
                         If lError = 0 Then lError = 9003
                         Dim ceErr As String = RasErrorDesc(lError)
+
+                        ' As when RasDial fails, the handle it returned is hung up.
+                        HangUp(hRasConn)
 
                         hRasConnection = IntPtr.Zero
                         Return CInt(lError)
